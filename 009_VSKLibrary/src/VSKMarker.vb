@@ -1,0 +1,69 @@
+Imports System.Windows.Media.Media3D
+
+''' <summary> Represents a marker in a .vsk file. </summary>
+''' <remarks>
+''' A marker file can have a local XYZ coordinte (for markers belonging to a particular skeletal segment in the model) 
+''' or a global XYZ coordinate for skeletal segment independent markers. This class represents them both. If LocalXYZ
+''' is 0,0,0 then XYZ is a global coordinate, otherwise it is a local coordinate.
+''' <br/> A radius is defined for each marker. In StanWin this was in 1000ths of a millimeter.
+''' </remarks>
+Public Class VSKMarker
+    Inherits VSKElement
+
+    Private MarkerStatusStrings As String()
+
+    Private MySegment As VSKSegment
+
+    Private MyRadius As Double
+
+    Private MyLocalXYZ As Point3D
+    ''' <summary> Retrieves the Local XYZ coordinate of the Marker. </summary>
+    ReadOnly Property LocalPosition As Point3D
+        Get
+            Return MyLocalXYZ
+        End Get
+    End Property
+    ''' <summary> Retrieves the Global XYZ Coordinate of the Marker. </summary>
+    ReadOnly Property GlobalPosition As Point3D
+        Get
+            ' Only this segment's matrix is applied; parent segments are not composed in.
+            If MySegment IsNot Nothing Then
+                Return MySegment.Matrix.Transform(MyLocalXYZ)
+            Else
+                ' Without a segment the stored coordinate is taken as already global.
+                Return MyLocalXYZ
+            End If
+        End Get
+    End Property
+    ReadOnly Property GlobalPositionWithZOffset As Point3D
+        Get
+            ' The offset is Shared, so one value applies to every marker of every loaded file.
+            Return GlobalPosition - VSKMarker.MarkerWithLowestZCoordinate
+        End Get
+    End Property
+
+    Shared MarkerWithLowestZCoordinate As Point3D
+    ReadOnly Property Radius() As Double
+        Get
+            Return MyRadius
+        End Get
+    End Property
+
+    Enum MarkerStatus
+        MarkerRequired
+        MarkerOptional
+        MarkerConstraint
+        MarkerMissing
+        MarkerMissingConstraint
+        Unknown
+    End Enum
+
+    Private MyMarkerStatus As MarkerStatus
+    ''' <summary> Retrieves the status of the marker. </summary>
+    ReadOnly Property Status() As MarkerStatus
+        Get
+            Return MyMarkerStatus
+        End Get
+    End Property
+
+End Class
