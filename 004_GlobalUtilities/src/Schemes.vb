@@ -66,7 +66,7 @@ Public Module Schemes
         End Function
 
         Public Overloads Function Contains(name As String) As Boolean
-            For Each item In Me
+            For Each item As EditableItemBaseClass In Me
                 ' ToString returns the name, so matching is exact and case-sensitive.
                 If item.ToString() = name Then
                     Return True
@@ -92,7 +92,7 @@ Public Module Schemes
             End If
 
             ' Search for the desired scheme
-            For Each item In Me
+            For Each item As EditableItemBaseClass In Me
                 If item.ToString() = name Then
                     Return item
                 End If

@@ -74,7 +74,7 @@ Public Class C3DAnalogChannel
                     MyData((i * ARV) + j) = C3DFile.ToSingle(MyFile.MyC3DData, StartIndex + (j * 4))
                 Else
 
-                    If Format = EC3DAnalogFormats.Signed Then
+                    If Format = EC3DAnalogFormats.EC3D_SignedAnalog Then
                         ' For example, a raw value of 2100 with offset 2048 and scale 0.01 gives
                         ' 0.52. Float data skips offset and scale.
                         MyData((i * ARV) + j) = (BitConverter.ToInt16(MyFile.MyC3DData, StartIndex + (j * 2)) - OffsetVal) * GeneralScale
