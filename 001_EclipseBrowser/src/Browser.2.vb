@@ -16,7 +16,7 @@ Imports VSControls
 Partial Public Class Browser
     Inherits UserControl
 
-    Dim WithEvents MyWkspc As Workspace3D
+    Dim WithEvents MyWkspc As Object
     Dim SelectedInputScheme As String = ""
     Dim SelectedVarScheme As String = ""
     Dim SelectedEventScheme As String = ""
@@ -31,7 +31,7 @@ Partial Public Class Browser
     Dim MenuStrings() As String = {"Open ", "Rename ", "Delete ", "Mark "}
     Dim LastClickedColumn As Integer = 0
 
-    Dim bIsCancelled As Boolean = False
+    Friend bIsCancelled As Boolean = False
 
     Dim MyCurrentWorkspaceSelection As String = ""
 

@@ -121,6 +121,6 @@ Partial Public Class Browser
     ''' </summary>
     Private RegistryWatcher As ManagementEventWatcher
 
-    Private MyLayoutWnd As GraphLayout.GraphLayout
+    Private MyLayoutWnd As Object
 
 End Class

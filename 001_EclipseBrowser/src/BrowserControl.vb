@@ -179,7 +179,7 @@ Partial Public Class Browser
         For j As Integer = 0 To SearchResultsList.Items.Count - 1
 
             ' The path comes from the j-th model object, not from the row's text.
-            CurrentEclipseItem = DirectCast(SearchResultsList.Objects.Cast(Of Object)(j), EclipseItem)
+            CurrentEclipseItem = DirectCast(SearchResultsList.Objects.Cast(Of Object)().ElementAt(j), EclipseItem)
 
             MyVariant(j, 0) = CurrentEclipseItem.FilePath
 
@@ -241,7 +241,7 @@ Partial Public Class Browser
 
                     ' A database whose entry cannot be built is left out silently.
                     Try
-                        Dim MyListViewEntry As New ListViewEntryModule.FolderEntry(MyDB.Folder, False)
+                        Dim MyListViewEntry As New ListViewEntryModule.FolderEntry(MyDB.Folder, False, Nothing)
 
                         ' Every entry starts checked, so the default search scope is everything
                         ' listed.
@@ -515,20 +515,6 @@ Partial Public Class Browser
 
     End Sub
 
-    ''' <summary>
-    ''' This structure is marshalled by value. Field order and the fixed string lengths of 260 and
-    ''' 80 set its layout, so they must not change.
-    ''' </summary>
-    Private Structure SHFILEINFO
-
-        Dim hIcon As IntPtr            ' : icon
-        Dim iIcon As Integer           ' : icon index
-        Dim dwAttributes As Integer    ' : SFGAO_ flags
-        <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, sizeconst:=260)> Dim szDisplayName As String
-        <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValTStr, sizeconst:=80)> Dim szTypeName As String
-
-    End Structure
-
     Private Sub SelectedForSearchList_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SelectedForSearchList.MouseDoubleClick
 
         For i As Integer = 0 To SelectedForSearchList.Items.Count - 1
@@ -537,7 +523,7 @@ Partial Public Class Browser
             ' the same index.
             If SelectedForSearchList.Items(i).Bounds.Contains(e.X, e.Y) Then
 
-                Dim MyLVE As ListViewEntryModule.ListViewEntry = DirectCast(SelectedForSearchList.Objects.Cast(Of Object)(i), ListViewEntryModule.ListViewEntry)
+                Dim MyLVE As ListViewEntryModule.ListViewEntry = DirectCast(SelectedForSearchList.Objects.Cast(Of Object)().ElementAt(i), ListViewEntryModule.ListViewEntry)
 
                 SetCurrentFolder(MyLVE.GetPath(-1, False), True, False)
 
@@ -560,10 +546,6 @@ Partial Public Class Browser
     Private Sub SearchResultsRB_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SearchResultsRB.CheckedChanged
 
         If SearchResultsRB.Checked Then UpdateQuickViewTrialList()
-
-    End Sub
-
-    Private Sub QV_SW_UpdateGUI(ByVal sender As Object, ByVal e As System.EventArgs) Handles QV_SW.UpdateGUI
 
     End Sub
 
@@ -590,7 +572,7 @@ Partial Public Class Browser
                                IO.Path.GetExtension(MyStr) = ExtensionsList(9) Then
                                 ' create a new listviewentry for this file and add it to the listview
 
-                                Dim MyCreatedNodeEntry As ListViewEntryModule.ListViewEntry = AddFileEntry(MyStr)
+                                Dim MyCreatedNodeEntry As ListViewEntryModule.ListViewEntry = AddFileEntry(MyStr, Nothing)
 
                                 SetItemMark(MyCreatedNodeEntry, EMarkNodeMethods.EToggle)
 

@@ -523,6 +523,69 @@ Module ListViewEntryModule
         End Function
 
         ''' <summary>
+        ''' Sets <paramref name="Key"/> of <paramref name="Section"/> to <paramref name="Value"/>. The
+        ''' keys that SaveENF writes itself go to their fields; any other key is kept by section in
+        ''' MyENFValues. Returns False if the key could not be set.
+        ''' </summary>
+        Public Function SetENFEntry(ByVal Section As String, ByVal Key As String, ByVal Value As String) As Boolean
+            If String.IsNullOrEmpty(Section) OrElse String.IsNullOrEmpty(Key) Then Return False
+            Dim entry As ENFEntry = Nothing
+            For Each e As ENFEntry In MyENFValues
+                If e.GetSection() = Section Then
+                    entry = e
+                    Exit For
+                End If
+            Next
+            If entry Is Nothing Then
+                entry = New ENFEntry(Section)
+                MyENFValues.Add(entry)
+            End If
+            If Section = ENF_NodeInformation Then
+                Select Case Key
+                    Case ENF_NodeType
+                        MyStereotypeFromENF = Value
+                        Return True
+                    Case ENF_NAME
+                        Return True
+                End Select
+            ElseIf Section.EndsWith(ENF_INFO_EXTENSION) Then
+                Dim field As StringENFEntry = Nothing
+                Select Case Key
+                    Case ENF_DESCRIPTION : field = Desc
+                    Case ENF_NOTES : field = Notes
+                    Case ENF_STAGES : field = Classification
+                    Case ENF_TrialType : field = TrialType
+                    Case ENF_GENDER : field = Gender
+                    Case ENF_SIDE : field = Side
+                    Case ENF_DIAGNOSIS : field = Diagnosis
+                    Case ENF_INJURY : field = Injury
+                    Case ENF_PATHOLOGY : field = Pathology
+                    Case ENF_ACTIVITY : field = Activity
+                    Case ENF_CREATIONDATEANDTIME
+                        ' Written by GetENFDateString as year,month,day,hour,minute,second
+                        Dim d As String() = Value.Split(","c)
+                        Try
+                            MyCreatedTime = New DateTime(CInt(d(0)), CInt(d(1)), CInt(d(2)), CInt(d(3)), CInt(d(4)), CInt(d(5)))
+                        Catch ex As Exception
+                            Return False
+                        End Try
+                        Return True
+                End Select
+                If field IsNot Nothing Then
+                    field.MyString = Value
+                    Return True
+                End If
+                Dim col As Integer
+                If Key.StartsWith(ENF_FP) AndAlso Integer.TryParse(Key.Substring(ENF_FP.Length), col) Then
+                    MyFPStrikes(col) = New FPENFEntry(Value)
+                    Return True
+                End If
+            End If
+            entry.AddKey(Key, Value)
+            Return True
+        End Function
+
+        ''' <summary>
         ''' Save this entry in ENF format to the file located at MyENFPath
         ''' </summary>
         ''' <returns>Returns True upon successful Write, False otherwise.

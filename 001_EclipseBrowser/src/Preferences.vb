@@ -437,7 +437,7 @@ Module Preferences
         Public Function WriteXML() As XElement
             Dim xs As New XElement(<Column TYPE=<%= Me.Type.ToString %> NAME=<%= Me.MyName %> WIDTH=<%= Me.MyWidth.ToString %> MUTUALLYEXCLUSIVE=<%= Me.MyValuesAreMutuallyExclusiveInSession.ToString %>></Column>)
 
-            For Each val In Me.MyValues
+            For Each val As ColumnValue In Me.MyValues
                 xs.Add(val.WriteXML)
             Next
             Return xs

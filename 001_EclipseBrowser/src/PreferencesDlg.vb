@@ -229,7 +229,7 @@ Public Class PreferencesDlg
             col.Type = CType(FieldCombo.SelectedIndex, Preferences.EColumnType)
             ChooseFromLB.Items.Clear()
             Select Case CType(FieldCombo.SelectedIndex, Preferences.EColumnType)
-                Case Preferences.EColumnType.Class, Preferences.EColumnType.Lab, Preferences.EColumnType.CustomField1, Preferences.EColumnType.CustomField2, Preferences.EColumnType.CustomField3, Preferences.EColumnType.CustomField4, Preferences.EColumnType.Subject, Preferences.EColumnType.Trial, Preferences.EColumnType.StartFrame, Preferences.EColumnType.EndFrame
+                Case Preferences.EColumnType.Description, Preferences.EColumnType.Notes, Preferences.EColumnType.Type, Preferences.EColumnType.Classification, Preferences.EColumnType.Gender, Preferences.EColumnType.Side, Preferences.EColumnType.Diagnosis, Preferences.EColumnType.Injury, Preferences.EColumnType.Pathology, Preferences.EColumnType.Activity
                     ChooseFromRB.Enabled = True
                     TypeFreelyRB.Enabled = True
                     For Each val As Preferences.ColumnValue In col.MyValues

@@ -359,6 +359,11 @@ End Class
 #Region "SearchSchemeDateTimeEntry class"
 Friend Class SearchSchemeDateTimeEntry : Inherits SearchSchemeEntry
     Private MyDateToken As EDateTokens
+    Friend Sub New(ByRef xe As XElement)
+        MyBase.New(xe)
+        MyDateToken = CType(Utils.GetEnum(Variable, GetType(EDateTokens), EDateTokens.MODIFIEDTIME), EDateTokens)
+    End Sub
+
     Friend Overrides Function GetHTML(ByVal format As Globals.ESearchItemFormat) As String
         Return "<span style='color:blue;font-size:16'>" & MyXERef.ToString() & " " & SearchableItems.ComparisonStrings(ComparisonOperator) & "</span> " & GetValueHTML(format)
     End Function
@@ -405,6 +410,14 @@ Friend Class SearchSchemeTimeSeriesEntry : Inherits SearchSchemeNumberEntry
         MyEndEvent = EndEvent
         MyFunc1 = func1
         MyFunc2 = func2
+    End Sub
+
+    Friend Sub New(ByRef xe As XElement)
+        MyBase.New(xe)
+        MyStartEvent = CType(Utils.GetEnum(xe.@StartEvent, GetType(EC3DValnebexEventTypes), EC3DValnebexEventTypes.NONE), EC3DValnebexEventTypes)
+        MyEndEvent = CType(Utils.GetEnum(xe.@EndEvent, GetType(EC3DValnebexEventTypes), EC3DValnebexEventTypes.NONE), EC3DValnebexEventTypes)
+        MyFunc1 = CType(Utils.GetEnum(xe.@Func1, GetType(EAvgMaxMin), EAvgMaxMin.MAX), EAvgMaxMin)
+        MyFunc2 = CType(Utils.GetEnum(xe.@Func2, GetType(EAvgMaxMin), EAvgMaxMin.MAX), EAvgMaxMin)
     End Sub
 
     ''' <summary>

@@ -6,7 +6,7 @@ Public Class SubjectView
     ''' It starts empty so that Count and ReDim Preserve work on the first add.
     ''' </summary>
     Private MySubjectMeasurements() As SubjectMeasurement = {}
-    Private WithEvents MyWkspc As Workspace.Workspace3D
+    Private WithEvents MyWkspc As Object
     Private MyPath As String
 
     ''' <summary>
@@ -23,8 +23,8 @@ Public Class SubjectView
             SubjectNameTB.Text = SubjectName
 
             ' Get the labelling template and material properties
-            If System.IO.File.Exists(Path & Globals.ExtensionsList(Globals.Extensions.LABELLING)) Then
-                Dim MyXDoc As XDocument = XDocument.Load(Path & Globals.ExtensionsList(Globals.Extensions.LABELLING))
+            If System.IO.File.Exists(Path & Globals.ExtensionsList(Globals.EFileExtensions.VSK)) Then
+                Dim MyXDoc As XDocument = XDocument.Load(Path & Globals.ExtensionsList(Globals.EFileExtensions.VSK))
                 With MyXDoc.Root
                     LabellingTemplateTB.Text = .@MODEL
                     Dim StaticParameters = From StaticParameter In .Descendants("StaticParameter") _
@@ -60,8 +60,8 @@ Public Class SubjectView
             End If
 
             ' Add any static parameters from the subject file
-            If System.IO.File.Exists(Path & Globals.ExtensionsList(Globals.Extensions.SUBJECT)) Then
-                Dim MyStream As StreamReader = System.IO.File.OpenText(Path & Globals.ExtensionsList(Globals.Extensions.SUBJECT))
+            If System.IO.File.Exists(Path & Globals.ExtensionsList(Globals.EFileExtensions.MP)) Then
+                Dim MyStream As StreamReader = System.IO.File.OpenText(Path & Globals.ExtensionsList(Globals.EFileExtensions.MP))
                 Do While MyStream.EndOfStream = False
                     ' This Try is per line, so a bad number or an empty name skips only that line.
                     Try
@@ -131,7 +131,7 @@ Public Class SubjectView
             System.IO.Path.Combine(Preferences.GetProgramDataFolder, "Asphalt.jpg"), _
             False)
         WorkspaceCtrl.Child = MyWkspc
-        If System.IO.File.Exists(System.IO.Path.ChangeExtension(MyPath, Globals.ExtensionsList(Globals.Extensions.LABELLING))) Then
+        If System.IO.File.Exists(System.IO.Path.ChangeExtension(MyPath, Globals.ExtensionsList(Globals.EFileExtensions.VSK))) Then
             MyWkspc.LoadSubject(MyPath)
         End If
         UpdateListView()
