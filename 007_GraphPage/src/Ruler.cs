@@ -325,4 +325,41 @@ namespace GraphPage
             throw new NotImplementedException();
         }
     }
+
+    /// <summary>
+    /// A converter that gives the highest of several sizes, so the ruler is as thick as its
+    /// largest label
+    /// </summary>
+    public class HighestValueConverter : IMultiValueConverter
+    {
+        /// <summary>
+        /// Returns the largest double among the values; labels not measured yet are skipped
+        /// </summary>
+        /// <param name="values">Label sizes</param>
+        /// <param name="targetType"></param>
+        /// <param name="parameter"></param>
+        /// <param name="culture"></param>
+        /// <returns>The highest value, or 0 when there is none</returns>
+        public object Convert(object[] values, Type targetType, object parameter, System.Globalization.CultureInfo culture)
+        {
+            double highest = 0.0;
+            foreach (object value in values)
+                if (value is double && (double)value > highest)
+                    highest = (double)value;
+            return highest;
+        }
+
+        /// <summary>
+        /// Not implemented
+        /// </summary>
+        /// <param name="value"></param>
+        /// <param name="targetTypes"></param>
+        /// <param name="parameter"></param>
+        /// <param name="culture"></param>
+        /// <returns></returns>
+        public object[] ConvertBack(object value, Type[] targetTypes, object parameter, System.Globalization.CultureInfo culture)
+        {
+            throw new NotImplementedException();
+        }
+    }
 }
