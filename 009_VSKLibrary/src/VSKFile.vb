@@ -46,6 +46,8 @@ Public Class VSKFile
             For i = 0 To q.Count - 1
                 MyMarkers.Add(New VSKMarker(q(i), MySegments))
             Next
+            ' GlobalPositionWithZOffset measures every marker from the lowest one.
+            If MyMarkers.Count > 0 Then VSKMarker.MarkerWithLowestZCoordinate = MyMarkers.OrderBy(Function(m) m.GlobalPosition.Z).First().GlobalPosition
 
             q = From p In xe.Descendants(xElementName_MarkerSet).Elements(xElementName_Sticks).Elements(xElementName_Stick) Select p
             For i = 0 To q.Count - 1

@@ -42,7 +42,8 @@ Public Class VSKMarker
         End Get
     End Property
 
-    Shared MarkerWithLowestZCoordinate As Point3D
+    ''' <summary> Set by VSKFile to the global position of the lowest marker it loaded. </summary>
+    Friend Shared MarkerWithLowestZCoordinate As Point3D
     ReadOnly Property Radius() As Double
         Get
             Return MyRadius
@@ -56,6 +57,7 @@ Public Class VSKMarker
         MarkerMissing
         MarkerMissingConstraint
         Unknown
+        MODELLED
     End Enum
 
     Private MyMarkerStatus As MarkerStatus
@@ -65,5 +67,23 @@ Public Class VSKMarker
             Return MyMarkerStatus
         End Get
     End Property
+
+    ''' <summary> Creates a new instance of a VSKMarker, from an XElement. </summary>
+    ''' <param name="xe"> A Marker element </param>
+    ''' <param name="segmentList"> The segments of the file, searched for the marker's SEGMENT </param>
+    Public Sub New(ByRef xe As XElement, ByRef segmentList As List(Of VSKSegment))
+        MyBase.New(xe)
+        ' The STATUS values, in the order of MarkerStatus; any other value gives Unknown.
+        MarkerStatusStrings = New String() {"required", "optional", "constraint", "missing", "missingconstraint", "unknown", "modelled"}
+
+        ' No SEGMENT, or one not in the list, leaves MySegment Nothing, so POSITION is global.
+        Dim segmentName = CType(xe.Attribute("SEGMENT"), String)
+        MySegment = segmentList.Find(Function(item As VSKSegment) item.Name = segmentName)
+        MyLocalXYZ = GetPosition(CType(xe.Attribute("POSITION"), String))
+        Double.TryParse(CType(xe.Attribute("RADIUS"), String), Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, MyRadius)
+
+        Dim status = Array.IndexOf(MarkerStatusStrings, If(CType(xe.Attribute("STATUS"), String), "").ToLowerInvariant())
+        MyMarkerStatus = If(status >= 0, CType(status, MarkerStatus), MarkerStatus.Unknown)
+    End Sub
 
 End Class

@@ -17,4 +17,12 @@ Public Class VSKParameter
         End Get
     End Property
 
+    ''' <summary> Creates a new instance of a VSKParameter, from an XElement. </summary>
+    ''' <param name="xe"> A parameter element; its VALUE is read with the invariant culture. </param>
+    Public Sub New(ByRef xe As XElement)
+        MyBase.New(xe)
+        ' A missing or unreadable VALUE leaves 0.
+        Double.TryParse(CType(xe.Attribute("VALUE"), String), Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, MyValue)
+    End Sub
+
 End Class

@@ -38,4 +38,27 @@ Public Class VSKSegment
     End Property
     Private MyMatrix As Matrix3D
 
+    ''' <summary> Creates a new instance of a VSKSegment, from an XElement. </summary>
+    ''' <param name="xe"> A Segment element </param>
+    ''' <param name="parent"> The parent segment, Nothing for the root </param>
+    ''' <param name="parameterList"> The parameters that POSITION, ORIENTATION and BOUNDS may name </param>
+    Public Sub New(ByRef xe As XElement, ByRef parent As VSKSegment, ByRef parameterList As List(Of VSKParameter))
+        MyBase.New(xe)
+        MyParent = parent
+
+        ' BOUNDS holds two corners, "x1 y1 z1 x2 y2 z2", in the segment's own frame.
+        Dim bounds = ResolveParameterString(CType(xe.Attribute("BOUNDS"), String), parameterList)
+        If bounds.Length = 6 Then MyBoundingBox = New Point3D() {New Point3D(bounds(0), bounds(1), bounds(2)), New Point3D(bounds(3), bounds(4), bounds(5))}
+
+        ' ORIENTATION is a helical vector (its direction the axis, its length the angle in radians)
+        ' and POSITION the offset, both relative to the parent; appending the parent's matrix makes
+        ' this the world transform. A missing attribute leaves that part out.
+        Dim o = ResolveParameterString(CType(xe.Attribute("ORIENTATION"), String), parameterList)
+        Dim axis = If(o.Length = 3, New Vector3D(o(0), o(1), o(2)), New Vector3D())
+        If axis.Length > 0 Then MyMatrix.Rotate(New Quaternion(axis, axis.Length * 180.0 / Math.PI))
+        Dim p = ResolveParameterString(CType(xe.Attribute("POSITION"), String), parameterList)
+        If p.Length = 3 Then MyMatrix.Translate(New Vector3D(p(0), p(1), p(2)))
+        If MyParent IsNot Nothing Then MyMatrix.Append(MyParent.Matrix)
+    End Sub
+
 End Class

@@ -32,4 +32,15 @@ Public Class VSKStick
             Return MyMarker2.Name
         End Get
     End Property
+
+    ''' <summary> Creates a new instance of a VSKStick, from an XElement. </summary>
+    ''' <param name="xe"> A Stick element </param>
+    ''' <param name="markerList"> The markers of the file, searched for MARKER1 and MARKER2 </param>
+    Public Sub New(ByRef xe As XElement, ByRef markerList As List(Of VSKMarker))
+        MyBase.New(xe)
+        Dim name1 = CType(xe.Attribute("MARKER1"), String)
+        Dim name2 = CType(xe.Attribute("MARKER2"), String)
+        MyMarker1 = markerList.Find(Function(item As VSKMarker) item.Name = name1)
+        MyMarker2 = markerList.Find(Function(item As VSKMarker) item.Name = name2)
+    End Sub
 End Class
