@@ -1,0 +1,88 @@
+Imports System.IO
+Imports System.Text
+
+''' <summary>
+''' Test helper: writes a small floating-point .c3d file (header, POINT, EVENT and EVENT_CONTEXT
+''' parameters, marker data with residual 0) in the layout C3DFile reads. Frame 1 is time 0.
+''' </summary>
+Public Module C3DWriter
+
+    Public Sub WriteC3D(path As String, rate As Single, markers As (Name As String, XYZ As Single(,))(),
+                        events As (Context As String, Label As String, Time As Single)())
+        Dim frames As Integer = If(markers.Length = 0, 0, markers(0).XYZ.GetLength(0))
+        Dim times(events.Length - 1, 1) As Single
+        For i As Integer = 0 To events.Length - 1
+            times(i, 1) = events(i).Time
+        Next
+        Dim params = Function(dataStart As Short)
+                         Dim ms As New MemoryStream, w As New BinaryWriter(ms)
+                         Group(w, 1, "POINT") : Group(w, 2, "EVENT") : Group(w, 3, "EVENT_CONTEXT")
+                         Param(w, 1, "USED", CShort(markers.Length))
+                         Param(w, 1, "LABELS", markers.Select(Function(m) m.Name).ToArray())
+                         Param(w, 1, "SCALE", -1.0F)
+                         Param(w, 1, "RATE", rate)
+                         Param(w, 1, "DATA_START", dataStart)
+                         Param(w, 1, "FRAMES", CShort(frames))
+                         Param(w, 1, "UNITS", "mm")
+                         Param(w, 2, "USED", CShort(events.Length))
+                         Param(w, 2, "CONTEXTS", events.Select(Function(e) e.Context).ToArray())
+                         Param(w, 2, "ICON_IDS", events.Select(Function(e) CShort(Math.Max(0, Array.IndexOf(C3DLibrary.C3DValnebexEventTypeNames, e.Label)))).ToArray())
+                         Param(w, 2, "LABELS", events.Select(Function(e) e.Label).ToArray())
+                         Param(w, 2, "DESCRIPTIONS", events.Select(Function(e) "").ToArray())
+                         Param(w, 2, "SUBJECTS", events.Select(Function(e) "").ToArray())
+                         Param(w, 2, "TIMES", times)
+                         Param(w, 2, "GENERIC_FLAGS", events.Select(Function(e) 0S).ToArray())
+                         Param(w, 3, "USED", 3S)
+                         Param(w, 3, "LABELS", New String() {"Left", "Right", "General"})
+                         Return ms.ToArray()
+                     End Function
+        ' The parameter section starts at block 2 and leaves room for the zero byte that ends it.
+        Dim ds As Short = CShort(2 + (params(0).Length + 517) \ 512)
+        Using f As New BinaryWriter(File.Create(path))
+            f.Write(New Byte() {2, 80}) : f.Write(CShort(markers.Length)) : f.Write(0S) : f.Write(1S)
+            f.Write(CShort(frames)) : f.Write(0S) : f.Write(-1.0F) : f.Write(ds) : f.Write(0S) : f.Write(rate)
+            f.Seek(512, SeekOrigin.Begin)
+            f.Write(New Byte() {1, 80, CByte(ds - 2), 84}) : f.Write(params(ds))
+            f.Seek(512 * (ds - 1), SeekOrigin.Begin)
+            For fr As Integer = 0 To frames - 1
+                For Each m In markers
+                    f.Write(m.XYZ(fr, 0)) : f.Write(m.XYZ(fr, 1)) : f.Write(m.XYZ(fr, 2)) : f.Write(0.0F)
+                Next
+            Next
+        End Using
+    End Sub
+
+    Private Sub Group(w As BinaryWriter, id As Byte, name As String)
+        w.Write(CByte(name.Length)) : w.Write(CByte(256 - id)) : w.Write(Encoding.ASCII.GetBytes(name))
+        w.Write(3US) : w.Write(CByte(0))
+    End Sub
+
+    ' v is a String, String(), Short, Short(), Single or Single(,) (rows of 2-D floats).
+    Private Sub Param(w As BinaryWriter, id As Byte, name As String, v As Object)
+        Dim b As New MemoryStream, d As New BinaryWriter(b)
+        Dim s As String() = If(TypeOf v Is String, {CStr(v)}, TryCast(v, String()))
+        If s IsNot Nothing Then
+            Dim n As Integer = 1
+            For Each x In s : n = Math.Max(n, x.Length) : Next
+            d.Write(CByte(255)) : d.Write(CByte(If(TypeOf v Is String, 1, 2))) : d.Write(CByte(n))
+            If TypeOf v IsNot String Then d.Write(CByte(s.Length))
+            For Each x In s : d.Write(Encoding.ASCII.GetBytes(x.PadRight(n))) : Next
+        ElseIf TypeOf v Is Single(,) Then
+            Dim a As Single(,) = v
+            d.Write(CByte(4)) : d.Write(CByte(2)) : d.Write(CByte(a.GetLength(1))) : d.Write(CByte(a.GetLength(0)))
+            For Each x As Single In a : d.Write(x) : Next
+        Else
+            Dim a As Array = If(TypeOf v Is Array, v, New Object() {v})
+            Dim isShort As Boolean = TypeOf v Is Short OrElse TypeOf v Is Short()
+            d.Write(CByte(If(isShort, 2, 4))) : d.Write(CByte(If(TypeOf v Is Array, 1, 0)))
+            If TypeOf v Is Array Then d.Write(CByte(a.Length))
+            For Each x In a
+                If isShort Then d.Write(CShort(x)) Else d.Write(CSng(x))
+            Next
+        End If
+        d.Write(CByte(0))
+        w.Write(CByte(name.Length)) : w.Write(id) : w.Write(Encoding.ASCII.GetBytes(name))
+        w.Write(CUShort(b.Length + 2)) : w.Write(b.ToArray())
+    End Sub
+
+End Module
