@@ -137,6 +137,9 @@ Public Class GraphLayout
                 xg.HorizontalAlignment = Windows.HorizontalAlignment.Stretch
                 xg.VerticalAlignment = Windows.VerticalAlignment.Stretch
 
+                ' The combos were set before this graph existed, so it takes their events here.
+                xg.SetStartEvent(CType(StartEventCombo.SelectedIndex, EEventTypes))
+                xg.SetEndEvent(CType(EndEventCombo.SelectedIndex, EEventTypes))
                 xg.Init()
             Next r
         Next c
