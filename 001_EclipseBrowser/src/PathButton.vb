@@ -106,6 +106,50 @@ Partial Friend Class PathButton
         Return x
     End Function
 
+    ''' <summary>
+    ''' Lays the items out from left to right, each an arrow zone of ArrowButtonWidth followed by
+    ''' its name and RightSideMargin, one pixel apart, and draws them. An item's shades show when the
+    ''' mouse is over it; the arrow glows over the arrow zone and points down once clicked.
+    ''' </summary>
+    Protected Overrides Sub OnPaint(ByVal pevent As System.Windows.Forms.PaintEventArgs)
+        MyBase.OnPaint(pevent)
+        Dim g As Graphics = pevent.Graphics
+        Dim names(MyList.Count - 1) As String
+        For i As Integer = 0 To MyList.Count - 1
+            names(i) = MyList(i).Entry.Name
+        Next
+        MyWidth = GetTotalWidth(g, names)
+
+        Dim x As Integer = 1
+        For i As Integer = 0 To MyList.Count - 1
+            Dim item As PathButtonItem = MyList(i)
+            Dim w As Integer = 0
+            If Not String.IsNullOrEmpty(names(i)) Then
+                w = CInt(g.MeasureString(names(i), Me.Font).Width) + ArrowButtonWidth + RightSideMargin
+            End If
+            item.Rect = New Rectangle(x, 0, w, Me.Height - 1)
+            If w > 0 Then
+                If item.Hovers Then
+                    Using b As New SolidBrush(item.Colour)
+                        g.FillRectangle(b, item.Rect)
+                    End Using
+                    Using p As New Pen(item.DarkColour)
+                        g.DrawRectangle(p, item.Rect)
+                    End Using
+                End If
+                Dim arrow As Integer = If(item.ArrowClicked, 2, If(item.HoverArrow, 1, 0))
+                If arrow < ArrowList.Images.Count Then
+                    Dim img As Image = ArrowList.Images(arrow)
+                    g.DrawImage(img, x + (ArrowButtonWidth - img.Width) \ 2, (Me.Height - img.Height) \ 2)
+                End If
+                Using b As New SolidBrush(If(item.Hovers, item.DarkestColour, Me.ForeColor))
+                    g.DrawString(names(i), Me.Font, b, x + ArrowButtonWidth, (Me.Height - Me.Font.Height) \ 2)
+                End Using
+            End If
+            x += w + 1
+        Next
+    End Sub
+
     Private Sub EvaluateMousePosition()
         Dim pt As Point = Me.PointToClient(Control.MousePosition)
 

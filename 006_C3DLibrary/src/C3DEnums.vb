@@ -44,7 +44,8 @@ Public Enum EC3DAnalogFormats
 End Enum
 
 ''' <summary>
-''' R, X, Y and Z index the residual and coordinate rows of a trajectory.
+''' R, X, Y and Z index the residual and coordinate rows of a trajectory; XYZ gives the point and
+''' TIME_RELATIVE the time of the frame from the first frame.
 ''' </summary>
 Public Enum EC3DTrajectoryComponent
     R = 0

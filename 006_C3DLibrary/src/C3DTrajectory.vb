@@ -129,6 +129,9 @@ Public Class C3DTrajectory
             ' The enum value is used directly as an index into MyRXYZ, so its numbers must follow
             ' the R, X, Y, Z order. A negative residual means the frame is occluded.
             Return New C3DPoint(MyRXYZ(0)(index) < 0, MyRXYZ(1)(index), MyRXYZ(2)(index), MyRXYZ(3)(index))
+        ElseIf component = EC3DTrajectoryComponent.TIME_RELATIVE Then
+            ' Time of the frame from the first frame, in seconds
+            Return New C3DSingle(CSng(index / MyFile.VideoRate))
         Else
             If MyRXYZ(0)(index) >= 0 Then
                 Return New C3DSingle(MyRXYZ(component)(index))
