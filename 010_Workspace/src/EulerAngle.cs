@@ -7,12 +7,7 @@ using System.Windows.Media.Imaging;
 using System.Windows.Media.Media3D;
 using System.Timers;
 using System.Windows.Threading;
-using GraphPage.TypedEntity.AcquisitionControlService;
-using GraphPage.TypedEntity.AnalysisService;
-using GraphPage.TypedEntity.ResourceManagerService;
-using GraphPage.TypedEntity.ContourService;
 using System.Xml.Linq;
-using System.Viscon.Vulcan.Analog.CSharpInterface;
 using System.Linq;
 using Primitive3DSurfaces;
 

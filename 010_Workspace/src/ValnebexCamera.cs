@@ -8,14 +8,9 @@ using System.Windows.Media.Media3D;
 using System.Windows.Shapes;
 using System.Timers;
 using System.Windows.Threading;
-using GraphPage.TypedEntity.AcquisitionControlService;
-using GraphPage.TypedEntity.AnalysisService;
 using System.IO;
-using GraphPage.TypedEntity.ResourceManagerService;
-using GraphPage.TypedEntity.ContourService;
 using System.Xml;
 using System.Xml.Linq;
-using System.Viscon.Vulcan.Analog.CSharpInterface;
 using System.Linq;
 using Primitive3DSurfaces;
 

@@ -4,11 +4,6 @@ using System.Windows.Controls;
 using System.Windows.Media.Media3D;
 using System.Timers;
 using System.Windows.Threading;
-using GraphPage.TypedEntity.AcquisitionControlService;
-using GraphPage.TypedEntity.AnalysisService;
-using GraphPage.TypedEntity.ResourceManagerService;
-using GraphPage.TypedEntity.ContourService;
-using System.Viscon.Vulcan.Analog.CSharpInterface;
 using Primitive3DSurfaces;
 using System.Xml.Linq;
 
