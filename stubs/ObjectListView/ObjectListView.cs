@@ -61,12 +61,6 @@ namespace BrightIdeasSoftware
 
     public class ObjectListView : ListView, ISupportInitialize
     {
-        public ObjectListView()
-        {
-            View = View.Details;
-            FullRowSelect = true;
-        }
-
         // Raised for each click on the list, with the row's model and the column under the mouse.
         public event EventHandler<CellClickEventArgs> CellClick;
 
