@@ -5,6 +5,7 @@ Module HostExample
 
     Sub Main(ByVal args As String())
         Dim hostName As String = If(args.Length > 0, args(0), "proCalc")
+        Application.EnableVisualStyles()
         Dim form As New Form With {.Text = "Eclipse Browser - " & hostName, .Width = 1100, .Height = 700}
         Dim browser As New EclipseBrowser.Browser With {.Dock = DockStyle.Fill}
         form.Controls.Add(browser)
