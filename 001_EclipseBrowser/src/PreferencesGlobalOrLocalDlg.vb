@@ -22,7 +22,8 @@ Public Class PreferencesGlobalOrLocalDlg
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
         ' The radio buttons and the database combo write Preferences.StartupDatabase directly, so
-        ' Close is where those choices are saved.
+        ' Close is where those choices are saved, with the Fusion folder as the box shows it.
+        Preferences.FusionXMLFileFolder = FusionXMLTB.Text
         Preferences.SaveGlobalSettings()
         Me.DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Close()
@@ -268,6 +269,8 @@ Public Class PreferencesGlobalOrLocalDlg
             Dim res As DialogResult = fb.ShowDialog()
             If res = Windows.Forms.DialogResult.OK Then
                 FusionXMLTB.Text = fb.SelectedPath
+                Preferences.FusionXMLFileFolder = fb.SelectedPath
+                Preferences.SaveGlobalSettings()
             End If
         Catch ex As Exception
             MessageBox.Show("Browse for database failed. Error: " + ex.Message)
