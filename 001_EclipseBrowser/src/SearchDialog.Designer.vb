@@ -68,9 +68,9 @@ Partial Class SearchDialog
         '
         Me.SchemeCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.SchemeCombo.FormattingEnabled = True
-        Me.SchemeCombo.Location = New System.Drawing.Point(100, 12)
+        Me.SchemeCombo.Location = New System.Drawing.Point(104, 12)
         Me.SchemeCombo.Name = "SchemeCombo"
-        Me.SchemeCombo.Size = New System.Drawing.Size(200, 21)
+        Me.SchemeCombo.Size = New System.Drawing.Size(196, 21)
         Me.SchemeCombo.TabIndex = 1
         '
         'NewNameTB
@@ -105,7 +105,7 @@ Partial Class SearchDialog
         'GroupColumn
         '
         Me.GroupColumn.Text = "Group"
-        Me.GroupColumn.Width = 45
+        Me.GroupColumn.Width = 40
         '
         'AndOrColumn
         '
@@ -115,17 +115,17 @@ Partial Class SearchDialog
         'ItemColumn
         '
         Me.ItemColumn.Text = "Item"
-        Me.ItemColumn.Width = 170
+        Me.ItemColumn.Width = 160
         '
         'ComparisonColumn
         '
         Me.ComparisonColumn.Text = "Comparison"
-        Me.ComparisonColumn.Width = 75
+        Me.ComparisonColumn.Width = 80
         '
         'ValueColumn
         '
         Me.ValueColumn.Text = "Value"
-        Me.ValueColumn.Width = 100
+        Me.ValueColumn.Width = 80
         '
         'FunctionsColumn
         '
@@ -135,7 +135,7 @@ Partial Class SearchDialog
         'EventsColumn
         '
         Me.EventsColumn.Text = "Events"
-        Me.EventsColumn.Width = 105
+        Me.EventsColumn.Width = 135
         '
         'EntryLabel
         '
