@@ -79,6 +79,7 @@ Partial Public Class Browser
         For Each Node As ListViewEntry In AsmCurrentNodes
             If Node.MyID = NodeID Then
                 SetItemMark(Node, EMarkNodeMethods.ESet)
+                Exit Sub
             End If
         Next
     End Sub
@@ -87,6 +88,7 @@ Partial Public Class Browser
         For Each Node As ListViewEntry In AsmCurrentNodes
             If Node.MyID = NodeID Then
                 SetItemMark(Node, EMarkNodeMethods.EClear)
+                Exit Sub
             End If
         Next
     End Sub
