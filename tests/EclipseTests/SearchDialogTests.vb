@@ -3,6 +3,12 @@ Imports GlobalUtilities
 Imports System.Windows.Forms
 Imports EclipseBrowser
 
+' Run alone: a modal box of a test running beside it would disable the dialog and so its buttons.
+<CollectionDefinition("SearchDialog", DisableParallelization:=True)>
+Public Class SearchDialogCollection
+End Class
+
+<Collection("SearchDialog")>
 Public Class SearchDialogTests
     Private ReadOnly Dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
 
