@@ -45,7 +45,7 @@ Module ExportExcel
                 For i As Integer = 0 To arr.GetLength(0) - 1
                     Dim line As String = ""
                     For j As Integer = 0 To arr.GetLength(1) - 1
-                        If Not String.IsNullOrEmpty(line) Then _
+                        If j > 0 Then _
                             line &= If(bCSV, ",", vbTab)
                         Dim val As Double
                         If Double.TryParse(arr(i, j).ToString(), val) Then
