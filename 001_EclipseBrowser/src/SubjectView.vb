@@ -279,7 +279,7 @@ Public Class TextProgressbar : Inherits ProgressBar
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim rect As Rectangle = ClientRectangle
         Dim g As Graphics = e.Graphics
-        ProgressBarRenderer.DrawHorizontalBar(g, rect)
+        If ProgressBarRenderer.IsSupported Then ProgressBarRenderer.DrawHorizontalBar(g, rect) Else ControlPaint.DrawBorder3D(g, rect, Border3DStyle.Sunken)
         ' This inset keeps the chunks and text inside the bar's border.
         rect.Inflate(-3, -3)
         If Value > 0 Then
@@ -289,7 +289,7 @@ Public Class TextProgressbar : Inherits ProgressBar
                 CInt(rect.Width * Value / Maximum), _
                 rect.Height)
 
-            ProgressBarRenderer.DrawHorizontalChunks(g, clip)
+            If ProgressBarRenderer.IsSupported Then ProgressBarRenderer.DrawHorizontalChunks(g, clip) Else g.FillRectangle(SystemBrushes.Highlight, clip)
         End If
 
         Dim percent As String = Value.ToString() & "/" & Maximum.ToString()
