@@ -548,7 +548,7 @@ Module ListViewEntryModule
                     Case ENF_NAME
                         Return True
                 End Select
-            ElseIf Section.EndsWith(ENF_INFO_EXTENSION) Then
+            ElseIf Section = GetStereoType() & ENF_INFO_EXTENSION Then
                 Dim field As StringENFEntry = Nothing
                 Select Case Key
                     Case ENF_DESCRIPTION : field = Desc
