@@ -448,7 +448,7 @@ Partial Public Class Browser
 
     End Sub
 
-    Private Sub HandleRestoreC3D(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIRestoreC3D.Click
+    Private Sub HandleRestoreC3D(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             Dim selItem As ListViewEntry = NodeListView.SelectedItems(0).Tag
             Dim Path As String = selItem.GetPath(MapToImageList(EFileExtensions.C3D), False)
