@@ -188,12 +188,13 @@ Partial Public Class Browser
             SetCurrentFolder(Path.GetDirectoryName(AsmCurrentFolder), False, False)
         End While
         ' If the deleted file belonged to a trial, only that extension is dropped, and the tree
-        ' and list refresh below is skipped.
+        ' and list refresh below is skipped, unless it was the trial's last file.
         For Each nodeEntry As ListViewEntry In AsmCurrentNodes
             Dim trial As TrialEntry = TryCast(nodeEntry, TrialEntry)
             If trial IsNot Nothing Then
                 If trial.FileBelongsToTrial(e.FullPath) Then
                     trial.RemoveExtension(e.FullPath)
+                    If trial.GetNodeType = ENodeTypes.EUnknownNode Then Exit For
                     NodeListView.Invalidate()
                     Exit Sub
                 End If
