@@ -24,7 +24,8 @@ Public Module Utils
         Return Path.Combine(sPath, ManufacturerDirectory, ApplicationDirectory)
     End Function
 
-    ' e.g. PublicDocuments\Valnebex, and PublicDocuments\Valnebex\Eclipse with the application folder
+    ' e.g. PublicDocuments\Valnebex, and PublicDocuments\Valnebex\Eclipse with the application folder;
+    ' the folder is made if it does not exist yet
     Public Function GetPublicDocumentsFolder(ByVal bWithApplicationDirectory As Boolean) As String
         Dim sPath As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)
         If String.IsNullOrEmpty(sPath) Then
@@ -35,6 +36,8 @@ Public Module Utils
         If bWithApplicationDirectory Then
             sPath = Path.Combine(sPath, ApplicationDirectory)
         End If
+        ' Callers save their settings files straight into it
+        Directory.CreateDirectory(sPath)
         Return sPath
     End Function
 
