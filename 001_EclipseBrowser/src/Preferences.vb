@@ -748,8 +748,8 @@ Module Preferences
             End While
         Else
             FusionXMLFileFolder = If(xeXML.@FusionFile, "")
-            ' With no CurrentFolder attribute the browser starts in the working folder.
-            AsmCurrentFolder = If(xeXML.@CurrentFolder, Environment.CurrentDirectory)
+            ' With no CurrentFolder attribute the browser starts in its public documents folder.
+            AsmCurrentFolder = If(xeXML.@CurrentFolder, Utils.GetPublicDocumentsFolder(True))
             Dim p = From el In xeXML.<EclipseDatabase> Select el
             For Each it In p
                 If Not it.@PATH Is Nothing Then
