@@ -83,6 +83,8 @@ Public Class PreferencesTests
         Assert.Equal("Walk,Trial,Take", Preferences.NodeTypes(ENodeTypes.ETrial).GetAllTypeStrings())
         Assert.Equal("Walk", Preferences.NodeTypes(ENodeTypes.ETrial).GetDefaultTypeString())
         Assert.Equal("Raw", Preferences.C3DVersionStrings(0))
+        ' A scheme loaded without labels keeps the current ones: the default is put back for the other tests.
+        Preferences.C3DVersionStrings(0) = "Labelled"
     End Sub
 
     <Fact>

@@ -1,4 +1,6 @@
 Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports GlobalUtilities
 Imports EclipseBrowser
 
@@ -8,10 +10,16 @@ Public Class SearchCollection
 End Class
 
 <Collection("Search")>
-Public Class SearchTests
-    Private ReadOnly Dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+Public Class SearchTests : Implements IDisposable
+    Private ReadOnly Dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Gait", "Pat", "S1")).FullName
+    Private ReadOnly Pat As String = Path.GetDirectoryName(Dir)
+    ' The Browser in a shown form (OnLoad runs Initialize); the settings it saves in ~/Valnebex/Eclipse are put back afterwards.
+    Private ReadOnly Host As New Form
+    Private ReadOnly B As New Browser
+    Private ReadOnly Settings As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "Valnebex", "Eclipse", "RegisteredEclipseDatabases.xml")
+    Private ReadOnly SavedSettings As String = If(File.Exists(Settings), File.ReadAllText(Settings), Nothing)
 
-    ' A session: John weighs 70 kg, Jane 55. Each trial's LKneeAngles X rises by s per frame (11 frames at 100 Hz),
+    ' The session Gait/Pat/S1: John weighs 70 kg, Jane 55. Each trial's LKneeAngles X rises by s per frame (11 frames at 100 Hz),
     ' so between the left foot contacts at 0.015, 0.055 and 0.095 s the two cycles peak at 50s and 90s.
     Public Sub New()
         File.WriteAllText(Path.Combine(Dir, "John.mp"), "$Bodymass=70")
@@ -24,10 +32,23 @@ Public Class SearchTests
             For i = 0 To 10 : x(i, 0) = t.Item4 * 10 * i : Next
             WriteC3D(Path.Combine(Dir, t.Item1 & ".c3d"), 100, {("LKneeAngles", x)}, contacts.Where(Function(c) t.Item1 <> "E").ToArray())
         Next
+        File.WriteAllLines(Path.Combine(Path.GetDirectoryName(Pat), "Gait.enf"), {"[Node Information]", "TYPE=ECLIPSEDATABASE"})
+        File.WriteAllLines(Path.Combine(Pat, "Pat.Patient.enf"), {"[Node Information]", "TYPE=SUBJECT"})
+        File.WriteAllLines(Path.Combine(Dir, "S1.Session.enf"), {"[Node Information]", "TYPE=SESSION"})
+        Host.Controls.Add(B)
+        Host.Show()
+        ' Marks outlive a Browser (the marked trials of other folders are listed too): none are left from other tests.
+        B.ClearMarksToolStripMenuItem.PerformClick()
     End Sub
 
-    ' Loads the scheme from its file and searches the session as the Browser's search thread does: count, then search.
-    Private Function Search(entries As XElement()) As EclipseItem()
+    Public Sub Dispose() Implements IDisposable.Dispose
+        B.ClearMarksToolStripMenuItem.PerformClick()
+        Host.Close()
+        If SavedSettings Is Nothing Then File.Delete(Settings) Else File.WriteAllText(Settings, SavedSettings)
+    End Sub
+
+    ' Writes the scheme to its file and loads it back.
+    Private Function SavedScheme(entries As XElement()) As SearchScheme
         Utils.UsePublicDataFoldersInsteadOfProgramData = True
         Utils.ManufacturerDirectory = Dir
         Dim scheme As New SearchScheme("s")
@@ -35,13 +56,41 @@ Public Class SearchTests
         Dim xml = <SearchScheme ReturnType="TRIAL"><%= entries %></SearchScheme>
         xml.Save(scheme.GetSchemeFileName())
         scheme.Load()
-        Dim browser As New Browser
+        Return scheme
+    End Function
+
+    ' Searches the session as the Browser's search thread does: count, then search.
+    Private Function Search(entries As XElement()) As EclipseItem()
+        Dim s = SavedScheme(entries)
+        B.SearchResultsList.ClearObjects()
         AsmSearchedItemCount = 0
         AsmSearchItemTotal = 0
-        scheme.Search(Dir, Nothing, True, browser, Nothing)
-        scheme.Search(Dir, Nothing, False, browser, Nothing)
-        Return browser.SearchResultsList.Objects.Cast(Of EclipseItem)().OrderBy(Function(i) i.Name).ToArray()
+        s.Search(Dir, Nothing, True, B, Nothing)
+        s.Search(Dir, Nothing, False, B, Nothing)
+        Return B.SearchResultsList.Objects.Cast(Of EclipseItem)().OrderBy(Function(i) i.Name).ToArray()
     End Function
+
+    ' Runs the scheme from the Search tab's Start button over the checked places and returns the names found.
+    Private Function StartSearch(entries As XElement()) As String()
+        AsmCurrentSearchScheme = SavedScheme(entries)
+        B.StartSearchBtn.PerformClick()
+        Dim timeout = Date.Now.AddSeconds(30)
+        Do Until B.StartSearchBtn.Visible OrElse Date.Now > timeout
+            Application.DoEvents()
+        Loop
+        Return B.SearchResultsList.Objects.Cast(Of EclipseItem)().Select(Function(i) i.Name).OrderBy(Function(n) n).ToArray()
+    End Function
+
+    ' Raises a protected On<event> of a list, as Windows does for a mouse or key press.
+    Private Shared Sub Raise(list As ListView, onEvent As String, e As EventArgs)
+        list.GetType().GetMethod(onEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, {e})
+    End Sub
+
+    ' A double click in the middle of a cell of a list.
+    Private Shared Sub DoubleClick(list As ListView, row As Integer, column As Integer)
+        Dim cell = list.Items(row).SubItems(column).Bounds
+        Raise(list, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + cell.Width \ 2, cell.Y + cell.Height \ 2, 0))
+    End Sub
 
     Private Shared ReadOnly Barefoot As XElement = <TextEntry ID="NOINTRDE" ComparisonOperator="Contains" ComparisonString="barefoot"/>
     Private Shared ReadOnly Shoes As XElement = <TextEntry ID="NOINTRDE" ComparisonOperator="Contains" ComparisonString="shoes"/>
@@ -77,5 +126,44 @@ Public Class SearchTests
         chain.Add(light)
         light.Add(Knee("AVG", "MAX", "NONE"))
         Assert.Equal({"B", "C"}, Search({chain}).Select(Function(i) i.Name))
+    End Sub
+
+    <Fact>
+    Public Sub SearchCoversOnlyTheCheckedPlacesAndADoubleClickedPlaceIsOpened()
+        B.OpenDatabaseFile(Pat)
+        B.EclipseTabCtrl.SelectedIndex = 1
+        Dim places = B.SelectedForSearchList
+        Assert.Equal({"S1"}, places.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        DoubleClick(places, 0, 0)
+        Assert.Equal(Path.Combine(Dir, "S1"), B.GetNodePath(B.GetActiveNode()))
+        ' The session's trials are the places now, all checked; the buttons uncheck and check them all.
+        Assert.Equal({"A", "B", "C", "D", "E"}, places.CheckedItems.Cast(Of ListViewItem).Select(Function(i) i.Text).OrderBy(Function(n) n))
+        B.UnCheckNodesBtn.PerformClick()
+        Assert.Empty(places.CheckedItems)
+        B.CheckNodesBtn.PerformClick()
+        Assert.Equal(5, places.CheckedItems.Count)
+        places.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "A").Checked = False
+        Assert.Equal({"C", "D", "E"}, StartSearch({Barefoot}))
+    End Sub
+
+    <Fact>
+    Public Sub MMarksASelectedResultAndADoubleClickedCellOpensItsTrialFileOrFolder()
+        B.OpenDatabaseFile(Dir)
+        B.EclipseTabCtrl.SelectedIndex = 1
+        Assert.Equal({"A", "C", "D", "E"}, StartSearch({Barefoot}))
+        Dim results = B.SearchResultsList
+        Dim c = results.Items.Cast(Of ListViewItem).First(Function(i) CType(i.Tag, EclipseItem).Name = "C")
+        Dim id = B.GetNodeIDFromPath(Path.Combine(Dir, "C"))
+        c.Selected = True
+        Raise(results, "OnKeyDown", New KeyEventArgs(Keys.M))
+        Assert.True(B.IsMarked(id))
+        ' The columns are Patient Classification, Patient, Session, Trial, Subject, then the scheme's values.
+        Dim opened As New List(Of String)
+        AddHandler B.EditFile, Sub(type, nodeID, f) opened.Add($"{type} {nodeID} {f}")
+        DoubleClick(results, c.Index, 3)
+        Assert.Equal({$"TRIAL {id} {Path.Combine(Dir, "C.c3d")}"}, opened)
+        DoubleClick(results, c.Index, 1)
+        Assert.Equal(Path.Combine(Pat, "Pat"), B.GetNodePath(B.GetActiveNode()))
+        Assert.Equal(0, B.EclipseTabCtrl.SelectedIndex)
     End Sub
 End Class
