@@ -423,7 +423,9 @@ Partial Public Class Browser
                 lve = AddFileEntry(oFD.Path, AsmActiveNode)
             Next
 
+            ' A new listing is in the default order and direction, whatever column sort came before.
             ListViewEntry.bSortByDefault = True
+            ListViewEntry.bSortAscending = True
             AsmCurrentNodes.Sort()
 
             ' Walk backwards because found entries are removed. A marked entry that still exists
