@@ -76,11 +76,6 @@ Public Class NavigateTests : Implements IDisposable
         Return Path.GetDirectoryName(B.GetNodePath(B.GetActiveNode()))
     End Function
 
-    ' Raises a protected On<event> of a control, as Windows does.
-    Private Shared Sub Raise(target As Object, onEvent As String, e As EventArgs)
-        target.GetType().GetMethod(onEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, {e})
-    End Sub
-
     ' Handles the events due for a moment, as a person's pace lets the file watcher's news arrive.
     Private Shared Sub Settle()
         Dim until As Date = Now.AddMilliseconds(300)

@@ -81,11 +81,6 @@ Public Class SearchTests : Implements IDisposable
         Return B.SearchResultsList.Objects.Cast(Of EclipseItem)().Select(Function(i) i.Name).OrderBy(Function(n) n).ToArray()
     End Function
 
-    ' Raises a protected On<event> of a list, as Windows does for a mouse or key press.
-    Private Shared Sub Raise(list As ListView, onEvent As String, e As EventArgs)
-        list.GetType().GetMethod(onEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(list, {e})
-    End Sub
-
     ' A double click in the middle of a cell of a list.
     Private Shared Sub DoubleClick(list As ListView, row As Integer, column As Integer)
         Dim cell = list.Items(row).SubItems(column).Bounds
