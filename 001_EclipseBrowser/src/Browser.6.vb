@@ -646,10 +646,10 @@ NextLevel:
                 'if prefix length as data type, try it
                 Dim TYPE As String = lve.GetStereoType
                 ' Applies when DataType begins with this node's stereotype and is longer. For
-                ' example, on a "SESSION" node a DataType of "SESSION" plus a suffix is looked up
-                ' as the suffix alone.
+                ' example, on a "SESSION" node a DataType of "SESSION_INFO" is looked up in
+                ' that section.
                 If DataType.Length > TYPE.Length AndAlso DataType.Substring(0, TYPE.Length) = TYPE Then
-                    var = lve.GetENFEntry(DataType.Substring(TYPE.Length), Variable)
+                    var = lve.GetENFEntry(DataType, Variable)
                     If Not var Is Nothing AndAlso var <> "" Then Return var
                 End If
 

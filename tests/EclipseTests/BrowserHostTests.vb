@@ -27,7 +27,7 @@ Public Class BrowserHostTests : Implements IDisposable
     Public Sub New()
         Enf(Path.Combine(Db, "Gait.enf"), "ECLIPSEDATABASE")
         Enf(Path.Combine(Db, "Pat", "Pat.Patient.enf"), "SUBJECT")
-        Enf(Path.Combine(Sess, "S1.Session.enf"), "SESSION", "[SESSION_INFO]", "NOTES=barefoot")
+        Enf(Path.Combine(Sess, "S1.Session.enf"), "SESSION", "[SESSION_INFO]", "NOTES=barefoot", "FLOOR=wood")
         ' "Visit" is no configured type name: the folder is typed by its TYPE key.
         Enf(Path.Combine(Db, "Pat", "V2", "V2.Visit.enf"), "SESSION")
         For Each t In {"Walk08", "Walk09"}
@@ -113,6 +113,7 @@ Public Class BrowserHostTests : Implements IDisposable
         Assert.Equal("slow", B.GetDiscreteData(w, "TRIAL_INFO", "DESCRIPTION"))
         Assert.Matches("SPEED=1.5\s+\[SUBJECT_INFO\]\s+DESCRIPTION=tall", File.ReadAllText(Path.Combine(Sess, "Walk09.Trial.enf")))
         Assert.Equal("barefoot", B.GetDiscreteData(w, "SESSION_INFO", "NOTES"))
+        Assert.Equal("wood", B.GetDiscreteData(w, "SESSION_INFO", "FLOOR"))
     End Sub
 
     <Fact>
