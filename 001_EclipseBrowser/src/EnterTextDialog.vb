@@ -20,20 +20,15 @@ Public Class EnterTextDialog
         'If available, increment text by one
         If (Not String.IsNullOrEmpty(LastUsedString)) AndAlso String.IsNullOrEmpty(Me.TextBox.Text) Then
             Dim idx As Int32 = LastUsedString.Length - 1
-            Try
-                ' This walks left from the end, and a non-digit makes Convert throw, which ends
-                ' the walk. "Trial19" becomes "Trial20", and "123" becomes "124".
-                While Convert.ToInt32(LastUsedString.Substring(idx, 1)) <> 0
-                    idx -= 1
-                    If idx < 0 Then Exit While
-                End While
-            Catch ex As Exception
-
-            End Try
+            ' This walks left from the end over all trailing digits, and the raised number keeps
+            ' their count. "Walk09" becomes "Walk10", "Trial10" becomes "Trial11", and "123" becomes "124".
+            While idx >= 0 AndAlso Char.IsDigit(LastUsedString(idx))
+                idx -= 1
+            End While
             If idx < (LastUsedString.Length - 1) Then
                 Dim int As Int32 = Convert.ToInt32(LastUsedString.Substring(idx + 1))
                 ' The raised value is stored back, so reopening without OK raises it again.
-                LastUsedString = LastUsedString.Substring(0, idx + 1) & (int + 1).ToString
+                LastUsedString = LastUsedString.Substring(0, idx + 1) & (int + 1).ToString(New String("0"c, LastUsedString.Length - idx - 1))
             End If
             Me.TextBox.Text = LastUsedString
         End If

@@ -280,4 +280,16 @@ Public Class NavigateTests : Implements IDisposable
         Assert.Equal({"EnterTextDialog"}, Dialogs)
         Assert.Contains("DESCRIPTION=barefoot", File.ReadAllLines(enf))
     End Sub
+
+    <Fact>
+    Public Sub EnterTextDialogProposesTheNextNumberAfterTheTextLastAccepted()
+        Dim dlg As New EnterTextDialog
+        dlg.Show()
+        dlg.TextBox.Text = "Walk09"
+        dlg.OK_Button.PerformClick()
+        dlg = New EnterTextDialog
+        dlg.Show()
+        Assert.Equal("Walk10", dlg.TextBox.Text)
+        dlg.Close()
+    End Sub
 End Class
