@@ -322,6 +322,7 @@ Public Class PreferencesDlg
 
     Private Sub RemoveFieldBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoveFieldBtn.Click
         If ChooseFromLB.SelectedIndex >= 0 Then
+            CType(ColumnLayoutListView.SelectedItems(0).Tag, Preferences.Column).MyValues.RemoveAt(ChooseFromLB.SelectedIndex)
             ChooseFromLB.Items.RemoveAt(ChooseFromLB.SelectedIndex)
         End If
     End Sub

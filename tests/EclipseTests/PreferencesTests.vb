@@ -61,7 +61,13 @@ Public Class PreferencesTests
         dlg.DescTextBox.Text = "Desc"
         dlg.WidthTextBox.Text = "150"
         dlg.ChooseFromRB.Checked = True
+        ' A removed value is gone from the column too, and the row after it is edited in its place.
         dlg.AddFieldBtn.PerformClick()
+        dlg.EditValueTB.Text = "Shod"
+        dlg.AddFieldBtn.PerformClick()
+        dlg.ChooseFromLB.SelectedIndex = 0
+        dlg.RemoveFieldBtn.PerformClick()
+        dlg.ChooseFromLB.SelectedIndex = 0
         dlg.EditValueTB.Text = "Barefoot"
         dlg.TrialTB.Text = "Trial,Take,Walk"
         dlg.TrialCB.SelectedItem = "Walk"
