@@ -39,7 +39,7 @@ Partial Public Class Browser
                     FilePath = Path.Combine(FilePath, "Valnebex")
                     FilePath = Path.Combine(FilePath, "Polygon4")
                     If Not Directory.Exists(FilePath) Then
-                        FilePath = Path.Combine(FilePath, "Polygon")
+                        FilePath = Path.Combine(Path.GetDirectoryName(FilePath), "Polygon")
                     End If
                     FilePath = Path.Combine(FilePath, "PAT.exe")
                     If File.Exists(FilePath) Then
