@@ -111,11 +111,11 @@ namespace Microsoft.Office.Interop.Excel
 
         public Range Cells => new Range(this, 1, 1, int.MaxValue, int.MaxValue);
 
-        // Range("A1", "C3") or Range("$A$1", "$C$3"); one address alone names one cell.
-        public Range Range(object Cell1, object Cell2 = null)
+        // Range("A1", "C3") or Range("$A$1", "$C$3").
+        public Range Range(object Cell1, object Cell2)
         {
             var from = Excel.Range.Parse(Convert.ToString(Cell1));
-            var to = Cell2 == null ? from : Excel.Range.Parse(Convert.ToString(Cell2));
+            var to = Excel.Range.Parse(Convert.ToString(Cell2));
             return new Range(this, from.Item1, from.Item2, to.Item1, to.Item2);
         }
 
@@ -172,44 +172,18 @@ namespace Microsoft.Office.Interop.Excel
             }
         }
 
-        // The absolute address, as "$B$3" for one cell or "$A$1:$C$4" for a block.
-        public string Address
-        {
-            get
-            {
-                string first = "$" + ColumnName(column1) + "$" + row1;
-                if (row1 == row2 && column1 == column2) return first;
-                return first + ":$" + ColumnName(column2) + "$" + row2;
-            }
-        }
+        // The absolute address of the range's top-left cell, as "$B$3".
+        public string Address => "$" + ColumnName(column1) + "$" + row1;
 
-        // A two-dimensional array fills the range from its top-left corner, whatever its lower
-        // bounds; any other value goes into every cell of the range.
+        // A two-dimensional array of the range's size fills it, whatever its lower bounds.
         public object Value
         {
-            get
-            {
-                sheet.Values.TryGetValue(Tuple.Create(row1, column1), out object v);
-                return v;
-            }
             set
             {
-                var array = value as Array;
+                var array = (Array)value;
                 for (int r = row1; r <= row2; r++)
-                {
                     for (int c = column1; c <= column2; c++)
-                    {
-                        object v = value;
-                        if (array != null && array.Rank == 2)
-                        {
-                            int i = array.GetLowerBound(0) + r - row1;
-                            int j = array.GetLowerBound(1) + c - column1;
-                            // Cells past the array's end get #N/A, as in Excel.
-                            v = i <= array.GetUpperBound(0) && j <= array.GetUpperBound(1) ? array.GetValue(i, j) : "#N/A";
-                        }
-                        sheet.Values[Tuple.Create(r, c)] = v;
-                    }
-                }
+                        sheet.Values[Tuple.Create(r, c)] = array.GetValue(array.GetLowerBound(0) + r - row1, array.GetLowerBound(1) + c - column1);
             }
         }
 
