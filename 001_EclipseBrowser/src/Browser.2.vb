@@ -305,6 +305,7 @@ Partial Public Class Browser
     ''' exact text, which must stay identical to the text added in BrowseButton_Click.
     ''' </summary>
     Private Sub SelectEclipseMenuHandler(sender As ContextMenuStrip, e As ToolStripItemClickedEventArgs)
+        sender.Close()
         Dim dbPath As EclipseDatabase = DirectCast(e.ClickedItem.Tag, EclipseDatabase)
         If dbPath IsNot Nothing Then
             ' A database is opened only if its ENF file exists.
