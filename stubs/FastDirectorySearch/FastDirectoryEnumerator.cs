@@ -1,7 +1,7 @@
 // Stand-in for FastDirectorySearch, an outside library (a quick file lister for Windows) that no
 // registry serves. It lists the files of a folder, optionally of its subfolders too, whose names
 // match a wildcard pattern (* and ?), without regard to case as on Windows, and gives each as a
-// FileData with its name and full path.
+// FileData with its name and full path. A folder that does not exist gives an empty listing.
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -42,6 +42,8 @@ namespace FastDirectorySearch
         {
             var match = new Regex("^" + Regex.Escape(searchPattern).Replace(@"\*", ".*").Replace(@"\?", ".") + "$",
                 RegexOptions.IgnoreCase);
+            if (!Directory.Exists(path))
+                return Enumerable.Empty<FileData>();
             return Directory.EnumerateFiles(path, "*", searchOption)
                 .Where(f => match.IsMatch(System.IO.Path.GetFileName(f)))
                 .Select(f => new FileData(f));
