@@ -88,15 +88,16 @@ Public Class VSKElement
                         dblParameterValues(iPar) = -dblParameterValues(iPar)
                     End If
                 Else
-                    ' With no matching parameter, the whole original token, operator included, is
-                    ' parsed as an invariant-culture number.
-                    dblParameterValues(iPar) = Double.Parse(v(iPar), NumberFormatInfo.InvariantInfo)
+                    ' With no matching parameter, the token before the operator is parsed as an
+                    ' invariant-culture number.
+                    dblParameterValues(iPar) = Double.Parse(tmp, NumberFormatInfo.InvariantInfo)
                 End If
 
                 Dim dblExpParam As Double = 0.0
-                ' An empty or unparsable operand leaves the value unchanged. Example: with
-                ' parameter L = 10, "-L/2" gives -10 / 2 = -5.
-                If Double.TryParse(pExpression, dblExpParam) Then
+                ' The operand is read with the invariant culture too; an empty or unparsable one
+                ' leaves the value unchanged. Example: with parameter L = 10, "-L/2" gives
+                ' -10 / 2 = -5.
+                If Double.TryParse(pExpression, NumberStyles.Float, NumberFormatInfo.InvariantInfo, dblExpParam) Then
                     Select Case nExpressionType
                         Case 0
                             dblParameterValues(iPar) += dblExpParam
