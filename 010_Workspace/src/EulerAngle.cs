@@ -74,15 +74,15 @@ namespace Workspace
             double C2 = C * C;
             Matrix3D matR = new Matrix3D(
                ((A2 + (B2 + C2) * CosT) / abc),
-               ((A * B * (1 - CosT) - C * SSqrt * SinT) / abc),
-               ((A * C * (1 - CosT) + B * SSqrt * SinT) / abc),
-               0.0,
                ((A * B * (1 - CosT) + C * SSqrt * SinT) / abc),
+               ((A * C * (1 - CosT) - B * SSqrt * SinT) / abc),
+               0.0,
+               ((A * B * (1 - CosT) - C * SSqrt * SinT) / abc),
                ((B2 + (A2 + C2) * CosT) / abc),
-               ((B * C * (1 - CosT) - A * SSqrt * SinT) / abc),
+               ((B * C * (1 - CosT) + A * SSqrt * SinT) / abc),
                0.0,
                ((A * C * (1 - CosT) + B * SSqrt * SinT) / abc),
-               ((B * C * (1 - CosT) + A * SSqrt * SinT) / abc),
+               ((B * C * (1 - CosT) - A * SSqrt * SinT) / abc),
                ((C2 + (A2 + B2) * CosT) / abc),
                0.0,
                0.0, 0.0, 0.0, 1.0);
