@@ -37,6 +37,9 @@ namespace Workspace
       Vector3D axis = new Vector3D();
       axis.X = v.Z;
       axis.Z = -v.X;
+      // v along -Y leaves a zero axis, which turns nothing; any axis across Y turns it by 180.
+      if (axis.LengthSquared == 0)
+        axis.X = 1;
       // Angle between +Y and v in degrees; v along -Y gives 180.
       double angle = (System.Math.Acos(v.Y) * 180.0) / System.Math.PI;
       m_Rot.CenterX = m_Trans.OffsetX;
