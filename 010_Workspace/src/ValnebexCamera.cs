@@ -45,12 +45,12 @@ namespace Workspace
                     }
                     if (rotl.Length == 4)
                     {
-                        // The quaternion is stored as w x y z, scalar first.
+                        // The quaternion is stored as w x y z, scalar first; WPF takes it scalar last.
                         double w = Convert.ToDouble(rotl[0], System.Globalization.NumberFormatInfo.InvariantInfo);
                         double x = Convert.ToDouble(rotl[1], System.Globalization.NumberFormatInfo.InvariantInfo);
                         double y = Convert.ToDouble(rotl[2], System.Globalization.NumberFormatInfo.InvariantInfo);
                         double z = Convert.ToDouble(rotl[3], System.Globalization.NumberFormatInfo.InvariantInfo);
-                        QuaternionRotation3D qr3d = new QuaternionRotation3D(new Quaternion(w, x, y, z));
+                        QuaternionRotation3D qr3d = new QuaternionRotation3D(new Quaternion(x, y, z, w));
                         // Rotating about the camera position spins the cone in place, because the
                         // translation comes before this rotation.
                         m_Rot.CenterX = m_Trans.OffsetX;
