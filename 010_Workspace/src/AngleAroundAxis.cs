@@ -21,6 +21,8 @@ namespace Workspace
         private Vector m_MainDirection;
         private Vector m_SecondDirection;
         private TransparentDisc m_Angle;
+        // The span the disc was built with, read from FlatDisc3D.s_Degrees as GenerateVisual set it.
+        private double m_Degrees = FlatDisc3D.s_Degrees;
         public AngleAroundAxis(string name, ref ModelVisual3D v3d) : base(ref v3d, name)
         {
             m_Axis = new Vector(name, "255 255 0", ref v3d);
@@ -53,6 +55,13 @@ namespace Workspace
                 // Read before the count check so a missing value hides the marker through the
                 // catch.
                 double AngleValue = DP(xe.Attribute("Value").Value);
+                // The disc's span is fixed when it is built, so a changed angle builds a new disc.
+                if (AngleValue != m_Degrees)
+                {
+                    m_Angle.Hide();
+                    FlatDisc3D.s_Degrees = m_Degrees = AngleValue;
+                    m_Angle = new TransparentDisc(m_Name, "255 255 0", ref m_Parent);
+                }
                 IEnumerable<XElement> xVector = xe.Elements("Vector");
                 if (xVector.Count() == 3)
                 {
