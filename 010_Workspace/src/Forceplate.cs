@@ -15,7 +15,8 @@ namespace Workspace
 
     public Forceplate(string RGBColor, ref ModelVisual3D v3d, ref double[] Corners) : base(ref v3d, "ForcePlate", RGBColor, 255)
     {
-      m_Plate.Material = new DiffuseMaterial(new ImageBrush(new System.Windows.Media.Imaging.BitmapImage(new System.Uri( @"C:\Windows\Web\Wallpaper\FP.jpg", System.UriKind.Absolute))));
+      // The plate image sits with the subject view's images, in Valnebex\Eclipse under the common application data folder.
+      m_Plate.Material = new DiffuseMaterial(new ImageBrush(new System.Windows.Media.Imaging.BitmapImage(new System.Uri(System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "Valnebex", "Eclipse", "FP.jpg"), System.UriKind.Absolute))));
 
         v3d.Children.Add(m_Plate);
 
