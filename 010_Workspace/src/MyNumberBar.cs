@@ -44,8 +44,8 @@ namespace Workspace
                 double tickX = ActualWidth * (p - Minimum) / (Maximum - Minimum);
 
                 // Skips any label that would overlap the previous one or reach the Maximum label.
-                // A label 20 wide at tickX 100 needs lastX < 90 and lastMaxX > 120.
-                if((tickX - (ftext.Width / 2) > lastX) && ((tickX + ftext.Width) < lastMaxX))
+                // A label 20 wide at tickX 100 needs lastX < 90 and lastMaxX > 110.
+                if((tickX - (ftext.Width / 2) > lastX) && ((tickX + (ftext.Width / 2)) < lastMaxX))
                 {
                     dc.DrawText(ftext, new Point(tickX - (ftext.Width / 2), 0));
                     // Only labels that are drawn move lastX forward.

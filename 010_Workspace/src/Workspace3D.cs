@@ -887,16 +887,17 @@ namespace Workspace
                 {
                     System.Windows.Point p = VertexToScreenPt(m_HitPoint);
                     Label2D.Text = m_HitText;
+                    // Shown before it is measured, since a collapsed element measures 0 by 0.
+                    Label2D.Visibility = System.Windows.Visibility.Visible;
                     // Measure TextBlock minimum width
                     Label2D.Measure(new System.Windows.Size(1000, 1000));
                     // The hover label sits to the right of the point, offset by the margin, unless
                     // that would run past the canvas edge; then it flips to the left side.
-                    if (p.X + m_TextBlockMargin + Label2D.ActualWidth < LabelCanvas.ActualWidth)
+                    if (p.X + m_TextBlockMargin + Label2D.DesiredSize.Width < LabelCanvas.ActualWidth)
                         Canvas.SetLeft(Label2D, p.X + m_TextBlockMargin);
                     else
                         Canvas.SetLeft(Label2D, p.X - Label2D.DesiredSize.Width - m_TextBlockMargin);
                     Canvas.SetTop(Label2D, p.Y - Label2D.DesiredSize.Height / 2);
-                    Label2D.Visibility = System.Windows.Visibility.Visible;
                 }
                 else
                 {
@@ -922,11 +923,11 @@ namespace Workspace
                 }
 
                 m_Subjects[i].NewFrameAvailable(ref labels, ref inPos);
-                SetGraphPosition();
-                SetCameraPosition();
-                m_GraphPage.SetHorizontalCursorValue(FrameNumber);
-                m_FullScreenGraphPage.SetHorizontalCursorValue(FrameNumber);
             }
+            SetGraphPosition();
+            SetCameraPosition();
+            m_GraphPage.SetHorizontalCursorValue(FrameNumber);
+            m_FullScreenGraphPage.SetHorizontalCursorValue(FrameNumber);
         }
 
         private void TBSlider_ValueChanged(object sender, RoutedPropertyChangedEventArgs<double> e)
