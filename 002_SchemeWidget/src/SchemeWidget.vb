@@ -100,6 +100,8 @@ Public Class SchemeWidget
 		NewFunction()
 	End Sub
 	Private Sub NewFunction()
+		' Offers to save or reload a scheme being edited, before edit mode is switched off below.
+		CheckIfSchemeShouldBeSaved()
 		' The editable style marks that a new name is being entered; Enter, Escape and leaving the
 		' box only act on a name while it is set.
 		DropDown.DropDownStyle = ComboBoxStyle.DropDown
@@ -182,6 +184,8 @@ Public Class SchemeWidget
 		Dim s As String
 		Dim item As Object
 		Dim c As Char
+		' Until a name is typed over the prompt, the entry stays open, so Cancel can still end it.
+		If DropDown.Text = "" OrElse DropDown.Text = My.Resources.TypeNameAndEnter Then Exit Sub
 		' The typed name must not match an existing entry.
 		For Each item In DropDown.Items
 			If DropDown.Text = item Then
@@ -214,9 +218,9 @@ Public Class SchemeWidget
 			CreateNewScheme()
 			e.Handled = True
 		ElseIf DropDown.DropDownStyle = ComboBoxStyle.DropDown And e.KeyValue = Keys.Escape Then
-			'cancel adding a new one and set to the first one
+			'cancel adding a new one and set to the first one; with none, reset as a selection change does
 			DropDown.DropDownStyle = ComboBoxStyle.DropDownList
-			DropDown.SelectedIndex = 0
+			If DropDown.Items.Count > 0 Then DropDown.SelectedIndex = 0 Else DropDown_SelectedIndexChanged(Nothing, Nothing)
 			e.Handled = True
 		ElseIf DropDown.DropDownStyle = ComboBoxStyle.DropDownList And e.KeyValue = Keys.Delete Then
 			'delete
@@ -232,6 +236,9 @@ Public Class SchemeWidget
 			item = MySchemeList.GetScheme(CStr(DropDown.SelectedItem))
 			item.Delete()
 			MySchemeList.RemoveScheme(item)
+			' Ends editing of the deleted scheme, so the selection change below cannot save it again.
+			EditBtn.ImageKey = "Modify.png"
+			SaveBtn.Enabled = False
 			' Falls back to the default scheme's name; if that name is not listed, nothing is
 			' selected.
 			UpdateDropDown(DefaultItem.GetName())

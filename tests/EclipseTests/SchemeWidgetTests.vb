@@ -147,4 +147,80 @@ Public Class SchemeWidgetTests
             Directory.Delete(Folder, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub EndsANewEntryWithNoNameTypedByCancelOrEscape()
+        Dim list As SchemeList = Nothing, form As Form = Nothing
+        Dim widget = ShowWidget(list, form)
+        Try
+            widget.Initialize(list, New TestScheme("Default", Folder), "Alpha")
+            Dim newBtn = CType(widget.Controls("NewBtn"), Button), cancelBtn = CType(widget.Controls("EditBtn"), Button)
+            Using answerer As New MessageBoxAnswerer(DialogResult.OK)
+                ' Clicking Cancel takes the focus off the box first: neither the prompt text nor an
+                ' emptied box is a name, so Cancel ends the entry.
+                newBtn.PerformClick()
+                cancelBtn.Focus()
+                cancelBtn.PerformClick()
+                newBtn.PerformClick()
+                TypeNameAndEnter(widget, "")
+                cancelBtn.Focus()
+                cancelBtn.PerformClick()
+                Assert.Equal({"Alpha", "Beta"}, list.GetNames())
+                Assert.Equal("Alpha", widget.SelectedItem)
+                Assert.True(newBtn.Enabled)
+
+                ' Escape with no scheme left selects none, and New can be clicked again.
+                widget.DeleteScheme()
+                widget.SelectedItem = "Beta"
+                widget.DeleteScheme()
+                newBtn.PerformClick()
+                widget.HandleKeyDownPress(New KeyEventArgs(Keys.Escape))
+                Assert.Equal("", widget.SelectedItem)
+                Assert.True(newBtn.Enabled)
+                Assert.Equal(2, answerer.Shown.Count)
+            End Using
+        Finally
+            form.Dispose()
+            Directory.Delete(Folder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AsksToSaveAnEditedSchemeOnNewButNotOnceItIsDeleted()
+        Dim list As SchemeList = Nothing, form As Form = Nothing
+        Dim widget = ShowWidget(list, form)
+        Try
+            ' A scheme named like the default is listed, so deleting another one selects it.
+            File.WriteAllText(Path.Combine(Folder, "Default.testscheme"), "<TestScheme Colour=""grey""/>")
+            list.LoadSchemes(New TestScheme("Default", Folder))
+            Dim chosen As TestScheme = Nothing
+            AddHandler widget.NewScheme, Sub(s, e) chosen = e.SelectedScheme
+            widget.Initialize(list, New TestScheme("Default", Folder), "Alpha")
+
+            ' New while Alpha has unsaved changes asks first, and Yes saves them.
+            widget.EnterEditMode()
+            chosen.Colour = "green"
+            Using answerer As New MessageBoxAnswerer(DialogResult.Yes)
+                CType(widget.Controls("NewBtn"), Button).PerformClick()
+                Assert.Equal({"Save?: " & Strings.GetString("SaveChangesScheme")}, answerer.Shown)
+            End Using
+            Assert.Contains("green", File.ReadAllText(Path.Combine(Folder, "Alpha.testscheme")))
+            widget.HandleKeyDownPress(New KeyEventArgs(Keys.Escape))
+
+            ' Deleting Beta while it has unsaved changes only asks to confirm the deletion.
+            widget.SelectedItem = "Beta"
+            widget.EnterEditMode()
+            chosen.Colour = "green"
+            Using answerer As New MessageBoxAnswerer(DialogResult.OK)
+                widget.DeleteScheme()
+                Assert.Equal({"Confirm delete: " & Strings.GetString("ConfirmDeleteScheme") & " Beta"}, answerer.Shown)
+            End Using
+            Assert.False(File.Exists(Path.Combine(Folder, "Beta.testscheme")))
+            Assert.Equal("Default", widget.SelectedItem)
+            Assert.False(widget.IsEditing)
+        Finally
+            form.Dispose()
+            Directory.Delete(Folder, True)
+        End Try
+    End Sub
 End Class
