@@ -223,9 +223,10 @@ Partial Public Class Browser
                     AsmCurrentSearchScheme.Search(LVE.GetPath(-1, False), SearchedItems, False, Me, GetParent(LVE.MyParentNode))
                 Next
             End If
-            SearchFinished()
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+        Finally
+            SearchFinished()
         End Try
     End Sub
 

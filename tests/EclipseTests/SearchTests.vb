@@ -124,6 +124,29 @@ Public Class SearchTests : Implements IDisposable
     End Sub
 
     <Fact>
+    Public Sub AFailedSearchShowsItsErrorAndCanBeStartedAgain()
+        ' F's description is a number, which a text comparison refuses on the search thread.
+        File.WriteAllText(Path.Combine(Dir, "F.Trial.enf"), $"[TRIAL_INFO]{vbLf}DESCRIPTION=12{vbLf}")
+        B.OpenDatabaseFile(Dir)
+        B.EclipseTabCtrl.SelectedIndex = 1
+        Dim shown As New List(Of String)
+        Using closer As New Timer With {.Interval = 100}
+            AddHandler closer.Tick,
+                Sub()
+                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(d) d.GetType().Name = "MessageBoxForm").ToList()
+                        shown.Add(f.Text)
+                        f.Invoke(Sub() f.DialogResult = DialogResult.OK)
+                    Next
+                End Sub
+            closer.Start()
+            StartSearch({Barefoot})
+        End Using
+        Assert.Single(shown)
+        Assert.True(B.StartSearchBtn.Visible)
+        Assert.False(B.CancelBtn.Visible)
+    End Sub
+
+    <Fact>
     Public Sub SearchCoversOnlyTheCheckedPlacesAndADoubleClickedPlaceIsOpened()
         B.OpenDatabaseFile(Pat)
         B.EclipseTabCtrl.SelectedIndex = 1
