@@ -30,8 +30,14 @@ Friend MustInherit Class CalcBase
     Protected Shared Function Decode(ByRef sb As SearchBase, ByRef var As String) As CalcBase
         If String.IsNullOrEmpty(var) Then Return Nothing
         If var(0) = "("c Then
+            ' A group chains its operators up to its closing bracket, which is consumed.
             var = var.Substring(1)
-            Return New CalcOperation(sb, var, Decode(sb, var))
+            Dim op As CalcBase = Decode(sb, var)
+            Do While Not String.IsNullOrEmpty(var) AndAlso var(0) <> ")"c
+                op = New CalcOperation(sb, var, op)
+            Loop
+            If Not String.IsNullOrEmpty(var) Then var = var.Substring(1)
+            Return op
         ElseIf var(0) = ")"c Then
             var = var.Substring(1)
             Return Nothing

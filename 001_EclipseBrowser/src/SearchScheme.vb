@@ -83,9 +83,10 @@ Friend Class SearchScheme
                 For i = 1 To MySearchSchemeEntries.Count - 1
                     If MySearchSchemeEntries.Item(i).MyLogicalOperatorIsAnd Then
                         bResult = bResult And MySearchSchemeEntries.Item(i).Search(item, sessionItems)
-                        ' A False result ends the loop, so later Or entries are never evaluated.
-                        ' An Or entry is always evaluated, even when the result is already True.
-                        If Not bResult Then
+                        ' A False result ends the loop when no Or entry follows, since later And
+                        ' entries cannot make it True. An Or entry is always evaluated, even when
+                        ' the result is already True.
+                        If Not bResult AndAlso MySearchSchemeEntries.FindIndex(i + 1, Function(e) Not e.MyLogicalOperatorIsAnd) < 0 Then
                             Exit For
                         End If
                     Else
@@ -157,7 +158,12 @@ Friend Class SearchScheme
                     Try
                         Dim strings() As String = Directory.GetDirectories(item.Folder)
                         For Each s As String In strings
-                            childItem = RecursiveSearch(s, result, bCountOnly, hostDlg, item, returnType, highestType)
+                            ' An error inside one subfolder skips only that subfolder.
+                            Try
+                                childItem = RecursiveSearch(s, result, bCountOnly, hostDlg, item, returnType, highestType)
+                            Catch ex As Exception
+                                Continue For
+                            End Try
                             If childItem IsNot Nothing Then
                                 ' A return-type folder reports the first matched descendant and
                                 ' skips its remaining subfolders, so it gets at most one result.

@@ -43,10 +43,10 @@ Friend Class SUnknown
     End Sub
 
     ''' <summary>
-    ''' Returns -1 whatever the other object is.
+    ''' Sorts after every known value, and equal to another unknown.
     ''' </summary>
     Protected Overrides Function CompareForIComparable(ByVal obj As Object) As Integer
-        Return -1
+        Return If(TypeOf obj Is SUnknown, 0, 1)
     End Function
 End Class
 

@@ -121,6 +121,20 @@ Public Class SearchTests : Implements IDisposable
         chain.Add(light)
         light.Add(Knee("AVG", "MAX", "NONE"))
         Assert.Equal({"B", "C"}, Search({chain}).Select(Function(i) i.Name))
+        ' A failed AND still leaves a later OR its say: (shoes AND heavy) OR light.
+        Assert.Equal({"B", "C"}, Search({Shoes, Mass("GreaterThan", 60), Mass("LessThan", 60, False)}).Select(Function(i) i.Name))
+    End Sub
+
+    <Fact>
+    Public Sub FormulaGroupsAreEvaluatedWholeAndUnknownValuesSortLast()
+        Dim subject As New EclipseItem(Path.Combine(Dir, "John.mp"), Nothing, New List(Of String))
+        File.WriteAllLines(Path.Combine(Dir, "John.mp"), {"$A=2", "$B=1", "$C=2", "$D=3"})
+        Dim calc = Function(formula As String) CalcBase.DecodeVariable(New SearchMP(Nothing), formula).Calc(subject).ToDouble()
+        Assert.Equal(12.0, calc("$A*($B+$C+$D)"))
+        Assert.Equal(18.0, calc("$A*(($B+$C)*$D)"))
+        Dim values As New List(Of SType) From {New SDouble(2), New SDouble(1), SType.Unknown, New SDouble(3)}
+        values.Sort()
+        Assert.Equal({"1", "2", "3", ""}, values.Select(Function(v) v.ToString()))
     End Sub
 
     <Fact>
