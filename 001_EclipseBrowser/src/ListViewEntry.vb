@@ -672,7 +672,7 @@ Module ListViewEntryModule
             Try
                 ' Values are cleared first, so a missing or unreadable file leaves the entry with
                 ' no values and no error shown.
-                Dim s1 As StreamReader = File.OpenText(MyENFPath)
+                Using s1 As StreamReader = File.OpenText(MyENFPath)
                 Dim curSection As String = ""
                 Dim lhs As String = ""
                 Dim rhs As String = ""
@@ -684,9 +684,9 @@ Module ListViewEntryModule
                     If textString Is Nothing Then
                         Exit Do
                     End If
-                    ' The section name is the trimmed text between the first "[" and the "]" that
-                    ' follows it. Key lines before the first section are ignored.
-                    If textString.IndexOf("[") >= 0 AndAlso textString.IndexOf("]") > 0 Then
+                    ' A section line starts with "[", and its name is the trimmed text up to the
+                    ' "]" that follows. Key lines before the first section are ignored.
+                    If textString.Trim.StartsWith("[") AndAlso textString.IndexOf("]") > 0 Then
                         'replace the current section name with this if we have a section...
                         textString = textString.Substring(textString.IndexOf("[") + 1)
                         textString = textString.Substring(0, textString.IndexOf("]"))
@@ -716,7 +716,7 @@ Module ListViewEntryModule
                         End If
                     End If
                 Loop
-                s1.Close()
+                End Using
             Catch e As Exception
                 'no message...
             End Try

@@ -114,6 +114,11 @@ Public Class BrowserHostTests : Implements IDisposable
         Assert.Matches("SPEED=1.5\s+\[SUBJECT_INFO\]\s+DESCRIPTION=tall", File.ReadAllText(Path.Combine(Sess, "Walk09.Trial.enf")))
         Assert.Equal("barefoot", B.GetDiscreteData(w, "SESSION_INFO", "NOTES"))
         Assert.Equal("wood", B.GetDiscreteData(w, "SESSION_INFO", "FLOOR"))
+        ' A value holding brackets is read back from the file as a value, and the keys after it stay in their section.
+        B.SetDiscreteData(w, "TRIAL_INFO", "NOTES", "see [ref]")
+        B.OpenDatabaseFile(Sess)
+        w = Trial("Walk09")
+        Assert.Equal({"see [ref]", "1.5"}, {B.GetDiscreteData(w, "TRIAL_INFO", "NOTES"), B.GetDiscreteData(w, "TRIAL_INFO", "SPEED")})
     End Sub
 
     <Fact>
