@@ -372,10 +372,13 @@ Partial Public Class Browser
 
             ' The flag is cleared before the import runs, because ReadValnebexXMLFile calls
             ' UpdateCurrentNodes itself. Clearing it first stops that nested call from starting a
-            ' second import.
+            ' second import. The import may move to another folder, so the listing then starts
+            ' again for the folder that is current after it.
             If AsmReadFusionXMLFile Then
                 AsmReadFusionXMLFile = False
                 ReadValnebexXMLFile(AsmActiveNode)
+                UpdateCurrentNodes(AsmCurrentFolder, bUpdateList)
+                Exit Sub
             End If
 
             ' FileWatcher watches the parent folder unless the path is a drive root. C3DWatcher

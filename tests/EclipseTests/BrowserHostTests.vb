@@ -260,6 +260,8 @@ Public Class BrowserHostTests : Implements IDisposable
             ' The template and the measurements (a name the map file leaves as it is) go beside the session.
             Assert.Equal("template", File.ReadAllText(Path.Combine(session, "John Smith.vsk")))
             Assert.Equal({"$Shoe Size=42.5"}, File.ReadAllLines(Path.Combine(session, "John Smith.mp")))
+            ' The Browser watches the session it shows.
+            Assert.Equal(session, b2.C3DWatcher.Path)
             Assert.Empty(Dialogs)
         Finally
             h.Close()
