@@ -106,7 +106,7 @@ Partial Public Class Browser
         ' While a path that still exists is being processed, any event for something beneath it is
         ' ignored. For example, files created inside a newly created folder.
         If Not String.IsNullOrEmpty(MyCurrentUpdatingPath) AndAlso Directory.Exists(MyCurrentUpdatingPath) Then
-            If e.FullPath.StartsWith(MyCurrentUpdatingPath) Then Exit Sub
+            If (e.FullPath & Path.DirectorySeparatorChar).StartsWith(MyCurrentUpdatingPath & Path.DirectorySeparatorChar) Then Exit Sub
         End If
         ' This path is recorded before the current-folder check, so later events beneath it are
         ' suppressed even when this one is ignored. Only the folder branch clears it again.
@@ -184,7 +184,7 @@ Partial Public Class Browser
         RemoveEntryFromCache(e.FullPath)
         ' If the deleted path is the current folder or one of its ancestors, climb to parent
         ' folders until the current folder no longer lies under it.
-        While AsmCurrentFolder.StartsWith(e.FullPath)
+        While (AsmCurrentFolder & Path.DirectorySeparatorChar).StartsWith(e.FullPath & Path.DirectorySeparatorChar)
             SetCurrentFolder(Path.GetDirectoryName(AsmCurrentFolder), False, False)
         End While
         ' If the deleted file belonged to a trial, only that extension is dropped, and the tree
@@ -349,7 +349,7 @@ Partial Public Class Browser
                 ActionMenuItem.Tag = dbPath
                 ' The check mark goes only on the first registered database, and only when the
                 ' current folder lies under it.
-                If RegisteredEclipseDatabases.IndexOf(dbPath) = 0 AndAlso AsmCurrentFolder.StartsWith(dbPath.Folder) Then
+                If RegisteredEclipseDatabases.IndexOf(dbPath) = 0 AndAlso (AsmCurrentFolder & Path.DirectorySeparatorChar).StartsWith(dbPath.Folder & Path.DirectorySeparatorChar) Then
                     ActionMenuItem.Checked = True
                 End If
                 SelectEclipseMenu.Items.Add(ActionMenuItem)
@@ -418,7 +418,7 @@ Partial Public Class Browser
             Try
                 Dim subActionMenuItem As ToolStripMenuItem = New ToolStripMenuItem(dbPath.ToString())
                 subActionMenuItem.Tag = dbPath
-                If RegisteredEclipseDatabases.IndexOf(dbPath) = 0 AndAlso AsmCurrentFolder.StartsWith(dbPath.Folder) Then
+                If RegisteredEclipseDatabases.IndexOf(dbPath) = 0 AndAlso (AsmCurrentFolder & Path.DirectorySeparatorChar).StartsWith(dbPath.Folder & Path.DirectorySeparatorChar) Then
                     subActionMenuItem.Checked = True
                 End If
                 SelectEclipseMenu.Items.Add(subActionMenuItem)

@@ -78,9 +78,9 @@ Module Preferences
         ' reflects the previous open times.
         Dim xs As New XElement(<EclipseGlobalSettings Startup=<%= If(StartupDatabase IsNot Nothing, StartupDatabase.ENFPath, "") %> FusionFile=<%= FusionXMLFileFolder %> CurrentFolder=<%= AsmCurrentFolder %>/>)
         For Each db In RegisteredEclipseDatabases
-            ' Every database whose folder is a prefix of the current folder is stamped now, before
+            ' Every database whose folder holds the current folder is stamped now, before
             ' WriteXML, so the new time is what gets saved.
-            If AsmCurrentFolder.StartsWith(db.Folder) Then
+            If (AsmCurrentFolder & Path.DirectorySeparatorChar).StartsWith(db.Folder & Path.DirectorySeparatorChar) Then
                 db.SetTimeStamp()
             End If
             xs.Add(db.WriteXML)

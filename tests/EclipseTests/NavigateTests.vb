@@ -193,6 +193,31 @@ Public Class NavigateTests : Implements IDisposable
     End Sub
 
     <Fact>
+    Public Sub TheTreeFillsTheBranchOfTheCurrentFolderOnly()
+        ' S10's name starts with S1's; each has a subfolder.
+        Dim s10 = Path.Combine(Pat, "S10")
+        Directory.CreateDirectory(Path.Combine(s10, "Video10"))
+        Directory.CreateDirectory(Path.Combine(Sess, "Video1"))
+        B.OpenDatabaseFile(s10)
+        Raise(Ctl(Of Button)("ShowTreeBtn"), "OnClick", EventArgs.Empty)
+        Try
+            ' Away and back: the tree is built anew once and updated once.
+            B.OpenDatabaseFile(Pat)
+            B.OpenDatabaseFile(s10)
+            Dim tree = Ctl(Of TreeView)("FolderTreeView")
+            ' The tree starts below the database.
+            Dim node = Function(nodes As TreeNodeCollection, text As String) nodes.Cast(Of TreeNode).Single(Function(n) n.Text = text)
+            Dim children = Function(s As String) node(node(tree.Nodes, "Pat").Nodes, s).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text)
+            Assert.Equal("S10", tree.SelectedNode.Text)
+            Assert.Equal({"Video10"}, children("S10"))
+            ' S1 keeps the empty child that only gives it an expander.
+            Assert.Equal({""}, children("S1"))
+        Finally
+            Raise(Ctl(Of Button)("HideTreeBtn"), "OnClick", EventArgs.Empty)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheEclipseMenuOpensARegisteredDatabase()
         ' Browsing to a database registers it.
         B.OpenDatabaseFile(Db)
