@@ -195,13 +195,15 @@ Module Preferences
         End Function
 
         Public Sub SetTypeStrings(ByVal commaSeparatedString As String)
+            ' Input with no non-blank entry keeps the current strings, so the type keeps a
+            ' default name.
+            If commaSeparatedString.Replace(",", "").Trim() = "" Then Return
             MyNodeTypeStrings = commaSeparatedString.Split(CChar(","))
             For i As Integer = 0 To MyNodeTypeStrings.Length - 1
                 MyNodeTypeStrings(i) = MyNodeTypeStrings(i).Trim()
             Next
             ' Walks backwards so removing an empty entry and shifting the rest left never skips
             ' the entry that moves into slot i. Example: "Trial, ,Take" becomes {"Trial", "Take"}.
-            ' Input with no non-blank entry leaves the array empty.
             For i As Integer = MyNodeTypeStrings.Length - 1 To 0 Step -1
                 If String.IsNullOrEmpty(MyNodeTypeStrings(i)) Then
                     For j As Integer = i + 1 To MyNodeTypeStrings.Length - 1
@@ -606,9 +608,9 @@ Module Preferences
             Try
                 MyPath = xe.@PATH
                 ' Parsed with the current culture, matching the ToString used in WriteXML, so a
-                ' file only reads back reliably under the same culture. If parsing fails, the
-                ' scheme stays "Default"; the path is already set.
-                MyLastOpenenedTime = DateTime.Parse(xe.@LASTOPENED)
+                ' file only reads back reliably under the same culture. A missing or unreadable
+                ' time is left at its default, and the scheme is still read.
+                DateTime.TryParse(xe.@LASTOPENED, MyLastOpenenedTime)
                 ' Loading from XML sets the scheme without reloading the layout.
                 MyPreferenceScheme = If(xe.@SCHEME, "Default")
             Catch ex As Exception

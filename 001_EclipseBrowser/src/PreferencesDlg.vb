@@ -51,7 +51,7 @@ Public Class PreferencesDlg
         Dim pathtext As TextBox = CType(sender.Tag, TextBox)
 
         Dim dlg As New OpenFileDialog()
-        dlg.InitialDirectory = System.IO.Path.GetDirectoryName(pathtext.Text)
+        dlg.InitialDirectory = If(String.IsNullOrEmpty(pathtext.Text), "", System.IO.Path.GetDirectoryName(pathtext.Text))
         If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
             pathtext.Text = dlg.FileName
         End If

@@ -71,6 +71,8 @@ Public Class PreferencesTests
         dlg.EditValueTB.Text = "Barefoot"
         dlg.TrialTB.Text = "Trial,Take,Walk"
         dlg.TrialCB.SelectedItem = "Walk"
+        ' A name box emptied on the way to a new name keeps the names it had.
+        dlg.SessionTB.Text = ""
         dlg.Version1TB.Text = "Raw"
         dlg.OK_Button.PerformClick()
         Assert.Equal(DialogResult.OK, dlg.DialogResult)
@@ -88,6 +90,7 @@ Public Class PreferencesTests
         Assert.Equal([Enum].GetValues(GetType(Preferences.EColumnType)).Length, Preferences.ColumnLayoutArray.Count)
         Assert.Equal("Walk,Trial,Take", Preferences.NodeTypes(ENodeTypes.ETrial).GetAllTypeStrings())
         Assert.Equal("Walk", Preferences.NodeTypes(ENodeTypes.ETrial).GetDefaultTypeString())
+        Assert.Equal("Session", Preferences.NodeTypes(ENodeTypes.ESession).GetDefaultTypeString())
         Assert.Equal("Raw", Preferences.C3DVersionStrings(0))
         ' A scheme loaded without labels keeps the current ones: the default is put back for the other tests.
         Preferences.C3DVersionStrings(0) = "Labelled"
