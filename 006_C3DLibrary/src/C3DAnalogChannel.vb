@@ -68,7 +68,7 @@ Public Class C3DAnalogChannel
         Dim Format As EC3DAnalogFormats = MyFile.AnalogFormat
         Dim SizeOfArr As Integer = MyFile.MyC3DData.Length
 
-        For i As Integer = 0 To TotalPts - 1
+        For i As Integer = 0 To MyFile.EndFrame - MyFile.StartFrame
             For j As Integer = 0 To ARV - 1
                 If UseFloats Then
                     MyData((i * ARV) + j) = C3DFile.ToSingle(MyFile.MyC3DData, StartIndex + (j * 4))

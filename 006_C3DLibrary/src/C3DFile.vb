@@ -34,7 +34,7 @@ Public Class C3DFile
             Dim b As Byte() = GetEncodedBytes(s)
             outStream.Write(b, 0, b.Length)
             If b.Length < fixedLength Then
-                For i As Integer = s.Length To fixedLength - 1
+                For i As Integer = b.Length To fixedLength - 1
                     outStream.WriteByte(32)
                 Next
             End If
@@ -70,7 +70,7 @@ Public Class C3DFile
             outStream.WriteByte(GetEncodedBytesLength(MyName, MyIsLocked))
             outStream.WriteByte(Convert.ToByte(256 - MyID))
             SaveString(outStream, MyName, 0)
-            C3DConstants.SaveUInt16(outStream, MyDescription.Length + 3)
+            C3DConstants.SaveUInt16(outStream, GetEncodedBytes(MyDescription).Length + 3)
             outStream.WriteByte(GetEncodedBytesLength(MyDescription))
             SaveString(outStream, MyDescription, 0)
             For Each Param As C3D_PARAM In MyC3DParams
@@ -356,7 +356,7 @@ Public Class C3DFile
             Dim maxStringLength As Integer
             Dim ObjectSize As Byte = GetObjectSizeInBytes(maxStringLength)
             If ObjectSize = 255 Then
-                C3DConstants.SaveUInt16(outStream, MyDimensionCount + 1 + ElementCount * maxStringLength + MyDescription.Length + 5)
+                C3DConstants.SaveUInt16(outStream, MyDimensionCount + 1 + ElementCount * maxStringLength + GetEncodedBytes(MyDescription).Length + 5)
                 outStream.WriteByte(&HFF)
 
                 ' WRITE DIMENSIONS
@@ -388,7 +388,7 @@ Public Class C3DFile
             Else
                 C3DConstants.SaveUInt16(outStream, MyDimensionCount + _
                                                 ElementCount * ObjectSize + _
-                                                MyDescription.Length + 5)
+                                                GetEncodedBytes(MyDescription).Length + 5)
                 outStream.WriteByte(ObjectSize)
                 outStream.WriteByte(Convert.ToByte(MyDimensionCount))
                 If MyValues.Length = 0 Then
@@ -429,7 +429,7 @@ Public Class C3DFile
                         Next
                     Else
                         If ObjectSize = 1 Then
-                            outStream.WriteByte(CByte(MyValues(i)))
+                            outStream.WriteByte(CByte(MyValues(i) And 255))
                         Else
                             outStream.Write(BitConverter.GetBytes(MyValues(i)), 0, ObjectSize)
                         End If
@@ -1054,23 +1054,28 @@ Public Class C3DFile
         Return Save()
     End Function
     Public Function Save() As Boolean
+        Dim outFile As FileStream = Nothing
         Try
+            ' SET (OR ADD) THESE PARAMETERS BEFORE MEASURING; DATA_START KEEPS ITS SIZE WHEN ITS VALUE IS SET BELOW
+            SetParameterValue("POINT", "DATA_START", 0)
+            SetParameterValue("POINT", "USED", CInt(MyTrajectories.Length))
+            SetParameterValue("ANALOG", "USED", CInt(MyAnalogChannels.Length))
+            SetParameterValue("EVENT", "USED", MyEvents.Length)
+            SetParameterValue("POINT", "SCALE", -Math.Abs(MyVideoScale))    ' DATA IS ALWAYS WRITTEN AS FLOATS
+
             ' TEMPORARILY WRITE ALL C3D_GROUPS TO THE STREAM
             Dim ms As New MemoryStream()
             For Each Group As C3D_GROUP In MyC3DGroups
                 Group.Save(ms)
             Next
-            Dim ParamBlocks As UInt16 = 2 + (ms.Length \ 512)   ' ALLOTTED SPACE FOR PARAMETER SECTION
-            If ms.Length Mod 512 > 0 Then
+            Dim ParamBlocks As UInt16 = 2 + ((ms.Length + 4) \ 512)   ' ALLOTTED SPACE FOR PARAMETER SECTION AND ITS 4-BYTE HEADER
+            If (ms.Length + 4) Mod 512 > 0 Then
                 ParamBlocks += 1          ' ADD IN PARTIAL BLOCK FULL OF JUNK
             End If
             SetParameterValue("POINT", "DATA_START", ParamBlocks)
-            SetParameterValue("POINT", "USED", CInt(MyTrajectories.Length))
-            SetParameterValue("ANALOG", "USED", CInt(MyAnalogChannels.Length))
-            SetParameterValue("EVENT", "USED", MyEvents.Length)
 
             ' PERFORM ACTUAL WRTE OF C3D FILE
-            Dim outFile As FileStream = File.Create(MyFilePath)
+            outFile = File.Create(MyFilePath)
             outFile.WriteByte(MyParamSectionStart)
             outFile.WriteByte(&H50)        ' WRITE MAGIC NUMBER 'P'
             C3DConstants.SaveUInt16(outFile, MyTrajectories.Length)
@@ -1078,7 +1083,7 @@ Public Class C3DFile
             C3DConstants.SaveUInt16(outFile, MyStartFrame)
             C3DConstants.SaveUInt16(outFile, MyEndFrame)
             C3DConstants.SaveUInt16(outFile, 0)
-            outFile.Write(BitConverter.GetBytes(MyVideoScale), 0, 4)
+            outFile.Write(BitConverter.GetBytes(-Math.Abs(MyVideoScale)), 0, 4)
             C3DConstants.SaveUInt16(outFile, ParamBlocks)
             C3DConstants.SaveUInt16(outFile, MyAnalogToVideoRatio)
             outFile.Write(BitConverter.GetBytes(MyVideoRate), 0, 4)
@@ -1116,6 +1121,8 @@ Public Class C3DFile
             MyFileIsValid = False
             MyErrorMessage = "Error writing C3D file: " & MyFilePath & vbCrLf & vbCrLf & ex.Message
             Return False
+        Finally
+            If outFile IsNot Nothing Then outFile.Close()
         End Try
     End Function
     Private Function SaveArrayAsXML(ByRef arr As Array, Header As String) As XElement

@@ -287,7 +287,7 @@ Public Class C3DTrajectory
         ' The index is in hundredths of a frame. With VideoRate 100, StartFrame 1 and time 0.255
         ' it is 2550, which is frame 25 with a 50 percent step toward frame 26.
         Dim index As Integer = CType(100 * (1 + time * MyFile.VideoRate - MyFile.StartFrame), Integer)
-        Dim intIndex As Integer = index \ 100
+        Dim intIndex As Integer = CInt(Math.Floor(index / 100))
         Dim subIndex As Integer = index Mod 100
         If intIndex < 0 OrElse intIndex >= MyRXYZ(0).Length Then Return C3DType.Unknown
         If subIndex = 0 Then
@@ -331,8 +331,8 @@ Public Class C3DTrajectory
         Dim ret(sampleCnt - 1) As C3DType
         For i As Integer = 0 To sampleCnt - 1
             ' Samples are evenly spaced and include both ends; 0 to 1 s with 5 samples gives 0,
-            ' 0.25, 0.5, 0.75 and 1. A sampleCnt of 0 gives an empty array.
-            ret(i) = Me.GetValueAt(time1 + (time2 - time1) * i / (sampleCnt - 1), component)
+            ' 0.25, 0.5, 0.75 and 1. A sampleCnt of 1 gives the value at time1, and 0 an empty array.
+            ret(i) = Me.GetValueAt(time1 + (time2 - time1) * i / Math.Max(sampleCnt - 1, 1), component)
         Next
         Return ret
     End Function

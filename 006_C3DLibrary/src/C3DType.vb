@@ -338,6 +338,7 @@ Public Class C3DString
 
     Public Overrides Function FromString(ByVal str As String) As Boolean
         MyString = str
+        Return True
     End Function
 End Class
 
