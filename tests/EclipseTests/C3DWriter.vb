@@ -4,10 +4,10 @@ Imports System.Text
 ''' <summary>
 ''' Test helper: writes a small floating-point .c3d file (header, POINT, EVENT and EVENT_CONTEXT
 ''' parameters, marker data with residual 0) in the layout C3DFile reads. Frame 1 is time 0.
-''' A positive scale writes the markers as 16-bit integers (value / scale) instead.
-''' Optionally analog channels (ANALOG group; Samples(frame, sample), the same count of samples a
-''' frame for all) and a description for the POINT group, POINT:RATE and POINT:UNITS. The file ends on a whole
-''' block, as C3D files do.
+''' A positive scale writes the markers as 16-bit integers (value / scale) instead. Optionally
+''' analog channels as floats (ANALOG group; Samples(frame, sample), the same count of samples a
+''' frame for all) and a description for the POINT group, POINT:RATE and POINT:UNITS. The file
+''' ends on a whole block, as C3D files do.
 ''' </summary>
 Public Module C3DWriter
 
