@@ -108,12 +108,12 @@ Partial Public Class Browser
         If Not String.IsNullOrEmpty(MyCurrentUpdatingPath) AndAlso Directory.Exists(MyCurrentUpdatingPath) Then
             If (e.FullPath & Path.DirectorySeparatorChar).StartsWith(MyCurrentUpdatingPath & Path.DirectorySeparatorChar) Then Exit Sub
         End If
-        ' This path is recorded before the current-folder check, so later events beneath it are
-        ' suppressed even when this one is ignored. Only the folder branch clears it again.
-        MyCurrentUpdatingPath = e.FullPath
+        ' Only a path in the current folder is recorded, so an ignored event suppresses nothing
+        ' later. Only the folder branch clears it again.
         If Path.GetDirectoryName(e.FullPath) <> AsmCurrentFolder Then
             Exit Sub
         End If
+        MyCurrentUpdatingPath = e.FullPath
         System.Threading.Thread.Sleep(10)
 
         If File.Exists(e.FullPath) Then
@@ -134,8 +134,8 @@ Partial Public Class Browser
             Next
             ' if not, create a new node
             AddFileEntry(e.FullPath, AsmActiveNode)
-            ' The list is rebuilt with an empty filter string, whatever FilterTB currently holds.
-            UpdateListView("")
+            ' The list is rebuilt with the filter that FilterTB holds.
+            UpdateListView(FilterTB.Text)
         Else
             ' Not a file, so it is treated as a folder. Clearing the path afterwards lets events
             ' beneath it be handled again.
@@ -407,6 +407,7 @@ Partial Public Class Browser
     End Sub
 
     Private Sub BrowseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
+        If SelectEclipseMenu IsNot Nothing Then SelectEclipseMenu.Dispose()
         SelectEclipseMenu = New ContextMenuStrip()
         SelectEclipseMenu.Font = Me.Font
 

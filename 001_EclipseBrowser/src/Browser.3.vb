@@ -265,6 +265,7 @@ Partial Public Class Browser
                 End If
             End If
         Catch ex As Exception
+            MyProgress.Visible = False
         End Try
     End Sub
 
@@ -605,7 +606,7 @@ Partial Public Class Browser
                         Select Case eRootInfo.Name
                             Case XName.Get("dateofbirth")
 
-                            Case XName.Get("classification")
+                            Case XName.Get("patientclassification")
 
                             Case XName.Get("subjectmeasurements")
                                 ' do nothing
@@ -680,7 +681,7 @@ Partial Public Class Browser
 
                     ' Inject the latest test's subject measurements into the text file
                     If Not IO.File.Exists(strC3DiniFile) Then
-                        Dim fs As IO.StreamWriter
+                        Dim fs As IO.StreamWriter = Nothing
                         Try
                             fs = IO.File.CreateText(strC3DiniFile)
                             ' Each measurement is written as one Name=Value line.
@@ -690,6 +691,7 @@ Partial Public Class Browser
 
                             fs.Close()
                         Catch ex As Exception
+                            If fs IsNot Nothing Then fs.Close()
                             MsgBox(ex.Message)
                         End Try
                     End If

@@ -554,7 +554,7 @@ Partial Public Class Browser
 
     Public Function GetSelectedNodeType() As String
         'note for now more than one node cannot be selected/active
-        If NodeListView.SelectedItems.Count > 0 Then
+        If NodeListView.SelectedItems.Count > 0 AndAlso NodeListView.SelectedItems(0).Tag IsNot Nothing Then
             Return DirectCast(NodeListView.SelectedItems(0).Tag, ListViewEntry).GetStereoType
         Else
             Return ""

@@ -69,15 +69,15 @@ Partial Public Class Browser
         Public hIcon As IntPtr
         Public iIcon As Integer
         Public dwAttributes As Integer
-        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=255)> Public szDisplayName As String
-        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=255)> Public szTypeName As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> Public szDisplayName As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> Public szTypeName As String
     End Structure
 
     ''' <summary>
     ''' cbFileInfo tells the shell how many bytes of psfi it may write, and the return value is zero
     ''' when the call fails.
     ''' </summary>
-    Private Declare Ansi Function SHGetFileInfo Lib "shell32.dll" (ByVal pszPath As String, ByVal _
+    Private Declare Auto Function SHGetFileInfo Lib "shell32.dll" (ByVal pszPath As String, ByVal _
     dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, ByVal cbFileInfo As _
     Integer, ByVal uFlags As Integer) As IntPtr
 

@@ -393,6 +393,7 @@ Partial Public Class Browser
         Try
 
             ' create a context menu so user can decide which eclipse drive they want to switch to
+            If SelectEclipseMenu IsNot Nothing Then SelectEclipseMenu.Dispose()
             SelectEclipseMenu = New ContextMenuStrip()
 
             SelectEclipseMenu.Font = Font
@@ -430,7 +431,7 @@ Partial Public Class Browser
 
                             ' The entry is built only to get its node type for the icon. A folder
                             ' whose entry throws is left out of the menu.
-                            Dim MyFolderEntry As New ListViewEntryModule.FolderEntry(MyStr, False, lve)
+                            Dim MyFolderEntry As New ListViewEntryModule.FolderEntry(MyStr, False, lve.MyParentNode)
                             Dim MyToolStripItem As New ToolStripMenuItem(IO.Path.GetFileName(MyStr))
                             MyToolStripItem.Tag = MyStr
                             MyToolStripItem.Image = NodeSymbols.Images.Item(CInt(MyFolderEntry.GetNodeType))

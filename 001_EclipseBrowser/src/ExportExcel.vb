@@ -39,8 +39,8 @@ Module ExportExcel
             saveFileDialog.Filter = "Comma separated values files (*.csv)|*.csv|Tab separated ASCII files (*.txt)|*.txt"
             If saveFileDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Dim bCSV As Boolean = False
-                ' The check is case-sensitive, so a name ending in .CSV is written tab separated.
-                If IO.Path.GetExtension(saveFileDialog.FileName) = ".csv" Then bCSV = True
+                ' The check ignores case, so a name ending in .CSV is written comma separated too.
+                If IO.Path.GetExtension(saveFileDialog.FileName).ToLower = ".csv" Then bCSV = True
                 writer = IO.File.CreateText(saveFileDialog.FileName)
                 For i As Integer = 0 To arr.GetLength(0) - 1
                     Dim line As String = ""

@@ -405,7 +405,7 @@ Module Globals
         If AsmCurrentSearchScheme IsNot Nothing Then
             ' MyReturnType must match a stereotype in Preferences.NodeTypes, otherwise Find
             ' returns Nothing and ToString throws.
-            ret = "Return type: " & STYLE_ReturnType & Preferences.NodeTypes.Find(Function(item As Preferences.EclipseNodeType) _
+            ret &= "Return type: " & STYLE_ReturnType & Preferences.NodeTypes.Find(Function(item As Preferences.EclipseNodeType) _
                                         item.StereoType = AsmCurrentSearchScheme.MyReturnType).ToString() & STYLE_END & _
                   ". Search criteria: "
             If AsmCurrentSearchScheme.MySearchSchemeEntries.Count = 0 Then

@@ -904,6 +904,8 @@ Module ListViewEntryModule
             MyDisplayInList = bDisplayInList
             MyFolderPath = folderPath
             MyParentNode = Parent
+            ' A re-run after the folder was typed starts again without the files found before.
+            MyListOfEntryExtensions.Clear()
             Dim fds As IEnumerable(Of FileData) = FastDirectoryEnumerator.EnumerateFiles(folderPath, _
                                                                 MyName & ".*", _
                                                                 IO.SearchOption.TopDirectoryOnly)

@@ -84,12 +84,13 @@ Module SearchableItems
         If String.IsNullOrEmpty(s) Then Return Nothing
         For Each xe As XElement In SearchableItemsXML.Elements
             If s.StartsWith(xe.@ID) Then
-                s = s.Substring(xe.@ID.Length)
+                ' The rest after the group ID; s stays whole for the groups tried later.
+                Dim rest As String = s.Substring(xe.@ID.Length)
                 For Each xe2 As XElement In xe.Elements
-                    If s.StartsWith(xe2.@ID) Then
+                    If rest.StartsWith(xe2.@ID) Then
 
-                        If s.Length > xe2.@ID.Length Then 'its a token location first
-                            Dim tString As String = s.Substring(xe2.@ID.Length)
+                        If rest.Length > xe2.@ID.Length Then 'its a token location first
+                            Dim tString As String = rest.Substring(xe2.@ID.Length)
                             Return New XElementEx(xe2, tString)
                         Else
                             Return New XElementEx(xe2) 'its a top level item

@@ -131,7 +131,7 @@ Public Class SubjectView
             System.IO.Path.Combine(Preferences.GetProgramDataFolder, "Asphalt.jpg"), _
             False)
         WorkspaceCtrl.Child = MyWkspc
-        If System.IO.File.Exists(System.IO.Path.ChangeExtension(MyPath, Globals.ExtensionsList(Globals.EFileExtensions.VSK))) Then
+        If System.IO.File.Exists(MyPath & Globals.ExtensionsList(Globals.EFileExtensions.VSK)) Then
             MyWkspc.LoadSubject(MyPath)
         End If
         UpdateListView()

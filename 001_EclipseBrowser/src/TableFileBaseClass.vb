@@ -35,7 +35,7 @@ Friend Class TableFileBaseClass
             Else
                 FilePath = GetFileName(FilePath, Extension)
                 If File.Exists(FilePath) Then
-                    Dim MyStream As StreamReader = File.OpenText(FilePath)
+                    Using MyStream As StreamReader = File.OpenText(FilePath)
                     Dim sLine As String, sValues() As String
                     Do Until MyStream.EndOfStream
                         sLine = MyStream.ReadLine
@@ -50,7 +50,7 @@ Friend Class TableFileBaseClass
                             End If
                         End If
                     Loop
-                    MyStream.Close()
+                    End Using
                     Return MyTable.Count > 0
                 Else
                     Return False

@@ -270,8 +270,8 @@ Partial Public Class Browser
 
         MIRenameNode.Enabled = selCount = 1
         MIOpenNode.Enabled = selCount = 1
-        MIOpenFile.Enabled = selCount = 1
-        MIDeleteFile.Enabled = selCount = 1
+        MIOpenFile.Enabled = MIOpenFile.Enabled AndAlso selCount = 1
+        MIDeleteFile.Enabled = MIDeleteFile.Enabled AndAlso selCount = 1
         MIExportNode.DropDownItems.Clear()
         ' Fusion export requires a configured exporter path and exactly one selected report. It
         ' also needs a patient ancestor with a non-empty globalid. Failures while reading the ID
@@ -366,7 +366,7 @@ Partial Public Class Browser
                 ' Scans the raw data file for ".avi" or ".AVI" and walks backwards to the previous
                 ' NUL, backslash or invalid file-name character. Only the bare file name is kept,
                 ' so "...\walk01.avi" yields "walk01.avi".
-                For file As Integer = 0 To bytes.Length - 5
+                For file As Integer = 0 To bytes.Length - 4
                     Dim ext As String = Chr(bytes(file)) & Chr(bytes(file + 1)) & Chr(bytes(file + 2)) & Chr(bytes(file + 3))
                     If ext = ".avi" OrElse ext = ".AVI" Then
                         Dim nameIdx As Integer = file - 1

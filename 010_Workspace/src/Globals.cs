@@ -50,9 +50,9 @@ namespace Workspace
       m_rParentModelVisual = v3d;
 
       // The model file is expected beside the trial, named after the subject with a .VSK
-      // extension.
+      // extension added (a subject name may hold a dot).
       string vskpath = Path.Combine(Path.GetDirectoryName(FilePath), SubjectName);
-      vskpath = Path.ChangeExtension(vskpath, Extensions.VSK);
+      vskpath = vskpath + Extensions.VSK;
 
       // When absent the user picks a model file, starting in the template folder under Program
       // Files.

@@ -200,7 +200,7 @@ namespace Workspace
             // Clearing m_V3D drops everything hosted in it before the new subject is built.
             m_V3D.Children.Clear();
             m_Subjects.Clear();
-            m_Subjects.Add(new Subject(Path.GetFileNameWithoutExtension(filepath), filepath, ref m_V3D, true));
+            m_Subjects.Add(new Subject(Path.GetFileName(filepath), filepath, ref m_V3D, true));
         }
 
         public void LoadC3D(ref C3DLibrary.C3DFile file)
