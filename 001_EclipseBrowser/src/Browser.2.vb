@@ -106,7 +106,7 @@ Partial Public Class Browser
         ' While a path that still exists is being processed, any event for something beneath it is
         ' ignored. For example, files created inside a newly created folder.
         If Not String.IsNullOrEmpty(MyCurrentUpdatingPath) AndAlso Directory.Exists(MyCurrentUpdatingPath) Then
-            If (e.FullPath & Path.DirectorySeparatorChar).StartsWith(MyCurrentUpdatingPath & Path.DirectorySeparatorChar) Then Exit Sub
+            If IsInFolder(e.FullPath, MyCurrentUpdatingPath) Then Exit Sub
         End If
         ' Only a path in the current folder is recorded, so an ignored event suppresses nothing
         ' later. Only the folder branch clears it again.
@@ -184,7 +184,7 @@ Partial Public Class Browser
         RemoveEntryFromCache(e.FullPath)
         ' If the deleted path is the current folder or one of its ancestors, climb to parent
         ' folders until the current folder no longer lies under it.
-        While (AsmCurrentFolder & Path.DirectorySeparatorChar).StartsWith(e.FullPath & Path.DirectorySeparatorChar)
+        While IsInFolder(AsmCurrentFolder, e.FullPath)
             SetCurrentFolder(Path.GetDirectoryName(AsmCurrentFolder), False, False)
         End While
         ' If the deleted file belonged to a trial, only that extension is dropped, and the tree
@@ -349,7 +349,7 @@ Partial Public Class Browser
                 ActionMenuItem.Tag = dbPath
                 ' The check mark goes only on the first registered database, and only when the
                 ' current folder lies under it.
-                If RegisteredEclipseDatabases.IndexOf(dbPath) = 0 AndAlso (AsmCurrentFolder & Path.DirectorySeparatorChar).StartsWith(dbPath.Folder & Path.DirectorySeparatorChar) Then
+                If RegisteredEclipseDatabases.IndexOf(dbPath) = 0 AndAlso IsInFolder(AsmCurrentFolder, dbPath.Folder) Then
                     ActionMenuItem.Checked = True
                 End If
                 SelectEclipseMenu.Items.Add(ActionMenuItem)
@@ -419,7 +419,7 @@ Partial Public Class Browser
             Try
                 Dim subActionMenuItem As ToolStripMenuItem = New ToolStripMenuItem(dbPath.ToString())
                 subActionMenuItem.Tag = dbPath
-                If RegisteredEclipseDatabases.IndexOf(dbPath) = 0 AndAlso (AsmCurrentFolder & Path.DirectorySeparatorChar).StartsWith(dbPath.Folder & Path.DirectorySeparatorChar) Then
+                If RegisteredEclipseDatabases.IndexOf(dbPath) = 0 AndAlso IsInFolder(AsmCurrentFolder, dbPath.Folder) Then
                     subActionMenuItem.Checked = True
                 End If
                 SelectEclipseMenu.Items.Add(subActionMenuItem)

@@ -178,7 +178,7 @@ Partial Public Class Browser
                         nodes.RemoveAt(kk) ' remove FolderEntry from the nodes list because its not in the list of subfolders
                     Else
 
-                        If (AsmCurrentFolder & IO.Path.DirectorySeparatorChar).StartsWith(astrSubDirs(n0) & IO.Path.DirectorySeparatorChar) Then
+                        If IsInFolder(AsmCurrentFolder, astrSubDirs(n0)) Then
                             ' Keep track of the new Currently Selected FolderEntry
                             tnBranch = nodes(kk)
 
@@ -239,7 +239,7 @@ Partial Public Class Browser
                 Catch ex As Exception
                 End Try
 
-                If (AsmCurrentFolder & IO.Path.DirectorySeparatorChar).StartsWith(strSubDir & IO.Path.DirectorySeparatorChar) Then
+                If IsInFolder(AsmCurrentFolder, strSubDir) Then
                     tnBranch = tn
                     If AsmCurrentFolder = strSubDir Then
                         tnSelectAfterUpdate = tn

@@ -265,6 +265,14 @@ Module Globals
     End Function
 
     ''' <summary>
+    ''' True when p is folder itself or lies below it; a sibling whose name only starts with the
+    ''' folder's name, such as S10 beside S1, is not in it.
+    ''' </summary>
+    Friend Function IsInFolder(ByVal p As String, ByVal folder As String) As Boolean
+        Return (p & IO.Path.DirectorySeparatorChar).StartsWith(folder & IO.Path.DirectorySeparatorChar)
+    End Function
+
+    ''' <summary>
     ''' Method to get patient string given the first name, last name and dob.
     ''' </summary>
     ''' <param name="fn">The patient's first name</param>

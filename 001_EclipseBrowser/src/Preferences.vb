@@ -80,7 +80,7 @@ Module Preferences
         For Each db In RegisteredEclipseDatabases
             ' Every database whose folder holds the current folder is stamped now, before
             ' WriteXML, so the new time is what gets saved.
-            If (AsmCurrentFolder & Path.DirectorySeparatorChar).StartsWith(db.Folder & Path.DirectorySeparatorChar) Then
+            If IsInFolder(AsmCurrentFolder, db.Folder) Then
                 db.SetTimeStamp()
             End If
             xs.Add(db.WriteXML)
