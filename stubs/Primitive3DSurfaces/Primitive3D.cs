@@ -1,5 +1,5 @@
 // Stand-in for Primitive3D, the base of the Primitive3DSurfaces library of WPF 3-D shapes that
-// 010_Workspace draws with, which is not to be had. Each shape is a ModelVisual3D holding one
+// Workspace draws with, which is not to be had. Each shape is a ModelVisual3D holding one
 // GeometryModel3D whose mesh its constructor builds: callers set Transform (inherited) and
 // Material, and HitTest tells whether a model hit in the viewport is this shape's.
 using System;

@@ -1,5 +1,5 @@
 // Stand-ins for the shapes of the Primitive3DSurfaces library (see Primitive3D.cs), each a mesh in
-// its own unit frame, as the 010_Workspace callers scale and turn them: round shapes stand on the
+// its own unit frame, as the Workspace callers scale and turn them: round shapes stand on the
 // Y axis, flat ones lie in the X-Y plane facing +Z, and the text box lies in the Y-Z plane.
 using System;
 using System.Windows.Media.Media3D;
