@@ -30,9 +30,9 @@ namespace RegisterProEclipse
                 string eclipseLibPath = Path.Combine(programFilesFolder, "Eclipse");
                 eclipseLibPath = Path.Combine(eclipseLibPath, "Eclipse.ocx");
 
-                // get the full path to the Shogun Eclipse library
-                string shogunEclipseLibPath = Path.Combine(programFilesFolder, "proEclipse");
-                shogunEclipseLibPath = Path.Combine(shogunEclipseLibPath, "Eclipse.ocx");
+                // get the full path to the proEclipse library
+                string proEclipseLibPath = Path.Combine(programFilesFolder, "proEclipse");
+                proEclipseLibPath = Path.Combine(proEclipseLibPath, "Eclipse.ocx");
 
                 // create the process to unregister the DLL being replaced
                 Process   DllUtilityProcess = new Process();
@@ -43,7 +43,7 @@ namespace RegisterProEclipse
                 // is registered, so the two Eclipse.ocx files are never registered at the same
                 // time. /s suppresses regsvr32 dialogs, and the path is quoted because Program
                 // Files contains spaces.
-                DllUtilityProcess.StartInfo.Arguments = bRegister ? "-u /s \"" + eclipseLibPath + "\"" : "-u /s \"" + shogunEclipseLibPath + "\"";
+                DllUtilityProcess.StartInfo.Arguments = bRegister ? "-u /s \"" + eclipseLibPath + "\"" : "-u /s \"" + proEclipseLibPath + "\"";
                 DllUtilityProcess.StartInfo.UseShellExecute = false;
                 DllUtilityProcess.StartInfo.CreateNoWindow = true;
                 // Standard output is redirected but never read; with /s regsvr32 should write
@@ -67,7 +67,7 @@ namespace RegisterProEclipse
                 // Mirror of the first step: register swaps in proEclipse, -u swaps back to
                 // Eclipse. The second step runs even if the first failed, since regsvr32's exit
                 // code is never checked.
-                DllUtilityProcess.StartInfo.Arguments = bRegister ? "/s \"" + shogunEclipseLibPath + "\"" : "/s \"" + eclipseLibPath + "\"";
+                DllUtilityProcess.StartInfo.Arguments = bRegister ? "/s \"" + proEclipseLibPath + "\"" : "/s \"" + eclipseLibPath + "\"";
                 DllUtilityProcess.StartInfo.UseShellExecute = false;
                 DllUtilityProcess.StartInfo.CreateNoWindow = true;
                 DllUtilityProcess.StartInfo.RedirectStandardOutput = true;
