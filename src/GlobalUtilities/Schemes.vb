@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Drawing.Drawing2D
-Imports System.Xml
 Imports System.Xml.Linq
 
 Public Module Schemes
@@ -308,7 +306,7 @@ Public Module Schemes
 
         Public Function HasChanged() As Boolean
             Dim oldRoot As XElement = XMLRoot
-            Dim sHasChanged As Boolean = False
+            Dim bUnchanged As Boolean = False
             ' XMLRoot is cleared so SaveXMLFile builds a fresh root from the current values; the
             ' stored root is put back afterwards, so this check never changes the scheme.
             XMLRoot = Nothing
@@ -323,12 +321,12 @@ Public Module Schemes
                     XMLRoot.@BaseScheme = ""
                 End If
                 ' Compare them
-                sHasChanged = XNode.DeepEquals(XMLRoot, oldRoot)
+                bUnchanged = XNode.DeepEquals(XMLRoot, oldRoot)
             End If
             XMLRoot = oldRoot
             ' DeepEquals is True when the two roots are identical, so the result is negated. If
             ' SaveXMLFile produced no root, the scheme counts as changed.
-            Return Not sHasChanged
+            Return Not bUnchanged
         End Function
 
     End Class
