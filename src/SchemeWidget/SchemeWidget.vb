@@ -97,9 +97,9 @@ Public Class SchemeWidget
 #End Region
 #Region "Methods for New, Edit, Save, Delete"
 	Private Sub NewBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewBtn.Click
-		NewFunction()
+		StartNewScheme()
 	End Sub
-	Private Sub NewFunction()
+	Private Sub StartNewScheme()
 		' Offers to save or reload a scheme being edited, before edit mode is switched off below.
 		CheckIfSchemeShouldBeSaved()
 		' The editable style marks that a new name is being entered; Enter, Escape and leaving the
@@ -181,7 +181,7 @@ Public Class SchemeWidget
 		RaiseEvent UpdateGUI(Me, Nothing)
 	End Sub
 	Private Sub CreateNewScheme()
-		Dim s As String
+		Dim newName As String
 		Dim item As Object
 		Dim c As Char
 		' Until a name is typed over the prompt, the entry stays open, so Cancel can still end it.
@@ -195,11 +195,11 @@ Public Class SchemeWidget
 				Exit Sub
 			End If
 		Next
-		s = DropDown.Text
+		newName = DropDown.Text
 		' Names containing characters that are invalid in file names are rejected, and entry
 		' restarts with the prompt text.
 		For Each c In IO.Path.GetInvalidFileNameChars
-			If s.Contains(c) Then
+			If newName.Contains(c) Then
 				MsgBox(My.Resources.ContainsIllegalChars, MsgBoxStyle.Exclamation, "Error")
 				'call up a new entry again
 				NewBtn_Click(Nothing, Nothing)
@@ -207,8 +207,8 @@ Public Class SchemeWidget
 			End If
 		Next
 		DropDown.DropDownStyle = ComboBoxStyle.DropDownList
-		MySchemeList.AddScheme(DefaultItem.Clone(s))
-		UpdateDropDown(s)
+		MySchemeList.AddScheme(DefaultItem.Clone(newName))
+		UpdateDropDown(newName)
 		' Must follow UpdateDropDown, whose selection change switches edit mode off again.
 		Edit() 'switch to edit mode immediately
 	End Sub
@@ -252,7 +252,7 @@ Public Class SchemeWidget
 	Public Sub UpdateDropDown(Optional ByVal SelectThis As String = "")
 		' Read before Clear, which resets the selection to -1. Restoring by index means a changed
 		' list can land on a different name, and an index past the end leaves nothing selected.
-		Dim selI As Integer = DropDown.SelectedIndex
+		Dim oldIndex As Integer = DropDown.SelectedIndex
 
 		DropDown.Items.Clear()
 		Dim s As String
@@ -262,7 +262,7 @@ Public Class SchemeWidget
 		If Not String.IsNullOrEmpty(SelectThis) Then
 			SelectedItem = SelectThis
 		Else
-			SelectedIndex = selI
+			SelectedIndex = oldIndex
 		End If
 	End Sub
 	Private Sub DropDown_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles DropDown.Leave
@@ -279,7 +279,7 @@ End Class
 Public Class NewSchemeEventArgs
 	Inherits EventArgs
 	Public SelectedScheme As EditableItemBaseClass
-	Public Sub New(ByRef s As EditableItemBaseClass)
-		SelectedScheme = s
+	Public Sub New(ByRef scheme As EditableItemBaseClass)
+		SelectedScheme = scheme
 	End Sub
 End Class
