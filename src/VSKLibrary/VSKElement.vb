@@ -41,56 +41,56 @@ Public Class VSKElement
         ' empty token from doubled spaces or an unknown non-numeric name, makes the whole call
         ' return an empty array rather than a partial one.
         Try
-            Dim v As New List(Of String)
+            Dim tokens As New List(Of String)
             Dim i As Integer = 0
-            Dim tmp As String = ""
-            Dim bInBracket As Boolean = False
+            Dim token As String = ""
+            Dim bInQuotes As Boolean = False
             Do While (i < s.Length)
                 ' Single quotes toggle a quoted region where spaces stay inside the token; the
                 ' quote characters themselves are dropped, so "'a b' c" gives "a b" and "c".
                 If s.Chars(i) = "'"c Then
-                    bInBracket = Not bInBracket
-                ElseIf s.Chars(i) = " "c AndAlso Not bInBracket Then
-                    v.Add(tmp)
-                    tmp = ""
+                    bInQuotes = Not bInQuotes
+                ElseIf s.Chars(i) = " "c AndAlso Not bInQuotes Then
+                    tokens.Add(token)
+                    token = ""
                 Else
-                    tmp &= s.Chars(i)
+                    token &= s.Chars(i)
                 End If
                 i = i + 1
             Loop
             ' A trailing space adds no empty final token.
-            If tmp.Length > 0 Then v.Add(tmp)
+            If token.Length > 0 Then tokens.Add(token)
 
-            Dim dblParameterValues(0 To v.Count - 1) As Double
-            For iPar As Integer = 0 To v.Count - 1
-                tmp = v(iPar)
+            Dim dblParameterValues(0 To tokens.Count - 1) As Double
+            For iPar As Integer = 0 To tokens.Count - 1
+                token = tokens(iPar)
                 Dim nExpressionType As Integer = -1
                 Dim pExpression As String = ""
 
                 ' The search starts at index 1 so a leading minus is read as negation, not
                 ' subtraction. Only the first operator splits the token; the rest stays in the
                 ' operand.
-                Dim pos As Integer = tmp.IndexOfAny(New Char() {"+"c, "-"c, "*"c, "/"c}, 1)
+                Dim pos As Integer = token.IndexOfAny(New Char() {"+"c, "-"c, "*"c, "/"c}, 1)
                 If pos >= 0 Then
-                    nExpressionType = Array.IndexOf(New Char() {"+"c, "-"c, "*"c, "/"c}, tmp.Chars(pos))
-                    pExpression = tmp.Substring(pos + 1)
-                    tmp = tmp.Substring(0, pos)
+                    nExpressionType = Array.IndexOf(New Char() {"+"c, "-"c, "*"c, "/"c}, token.Chars(pos))
+                    pExpression = token.Substring(pos + 1)
+                    token = token.Substring(0, pos)
                     pExpression = pExpression.Trim
-                    tmp = tmp.Trim
+                    token = token.Trim
                 End If
 
                 ' The lookup uses the name without its leading minus; on duplicate names the first
                 ' match wins.
-                Dim myParameter = parameterList.Find(Function(item As VSKParameter) item.Name = If(tmp.Chars(0) = "-"c, tmp.Substring(1), tmp))
+                Dim myParameter = parameterList.Find(Function(item As VSKParameter) item.Name = If(token.Chars(0) = "-"c, token.Substring(1), token))
                 If myParameter IsNot Nothing Then
                     dblParameterValues(iPar) = myParameter.Value
-                    If tmp.Chars(0) = "-"c Then
+                    If token.Chars(0) = "-"c Then
                         dblParameterValues(iPar) = -dblParameterValues(iPar)
                     End If
                 Else
                     ' With no matching parameter, the token before the operator is parsed as an
                     ' invariant-culture number.
-                    dblParameterValues(iPar) = Double.Parse(tmp, NumberFormatInfo.InvariantInfo)
+                    dblParameterValues(iPar) = Double.Parse(token, NumberFormatInfo.InvariantInfo)
                 End If
 
                 Dim dblExpParam As Double = 0.0

@@ -40,7 +40,7 @@ Public Class VSKFile
             q = From p In xe.Descendants(xElementName_Skeleton).Elements(xElementName_Segment) Select p
             ' Only the first Segment directly under Skeleton becomes the root; sibling roots are
             ' skipped.
-            If q.Count >= 1 Then ReadSkeleton(CType(q(0), XElement), Nothing)
+            If q.Count >= 1 Then ReadSkeleton(q(0), Nothing)
 
             q = From p In xe.Descendants(xElementName_MarkerSet).Elements(xElementName_Markers).Elements(xElementName_Marker) Select p
             For i = 0 To q.Count - 1
