@@ -7,7 +7,6 @@ using System.Windows.Media.Media3D;
 using System.Timers;
 using System.Windows.Threading;
 using System.Xml.Linq;
-using System.Linq;
 using Primitive3DSurfaces;
 
 namespace Workspace

@@ -91,23 +91,21 @@ namespace Workspace
         /// </summary>
         protected Vector3D GetVectorFromXML(XElement xe)
         {
-            Vector3D v3d = new Vector3D()
+            return new Vector3D()
             {
                 X = DP(xe.Attribute("X").Value),
                 Y = DP(xe.Attribute("Y").Value),
                 Z = DP(xe.Attribute("Z").Value)
             };
-            return v3d;
         }
         protected Point3D GetPointFromXML(XElement xe)
         {
-            Point3D v3d = new Point3D()
+            return new Point3D()
             {
                 X = DP(xe.Attribute("X").Value),
                 Y = DP(xe.Attribute("Y").Value),
                 Z = DP(xe.Attribute("Z").Value)
             };
-            return v3d;
         }
     }
 }

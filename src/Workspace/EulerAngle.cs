@@ -8,7 +8,6 @@ using System.Windows.Media.Media3D;
 using System.Timers;
 using System.Windows.Threading;
 using System.Xml.Linq;
-using System.Linq;
 using Primitive3DSurfaces;
 
 namespace Workspace
@@ -55,20 +54,20 @@ namespace Workspace
         }
 
         /// <summary>
-        /// Rotates left by deg degrees around the axis right, using the Rodrigues matrix for an
+        /// Rotates vector by deg degrees around axis, using the Rodrigues matrix for an
         /// unnormalised axis; a zero-length axis divides by zero. Example: (1,0,0) about (0,0,1) by
         /// 90 gives (0,1,0).
         /// </summary>
-        private Vector3D RotateAboutVector(Vector3D left, Vector3D right, double deg)
+        private Vector3D RotateAboutVector(Vector3D vector, Vector3D axis, double deg)
         {
-            deg = 3.141592653589793 * deg / 180.0;
-            double abc = right.LengthSquared;
-            double SSqrt = right.Length;
+            deg = Math.PI * deg / 180.0;
+            double abc = axis.LengthSquared;
+            double SSqrt = axis.Length;
             double CosT = Math.Cos(deg);
             double SinT = Math.Sin(deg);
-            double A = right.X;
-            double B = right.Y;
-            double C = right.Z;
+            double A = axis.X;
+            double B = axis.Y;
+            double C = axis.Z;
             double A2 = A * A;
             double B2 = B * B;
             double C2 = C * C;
@@ -88,7 +87,7 @@ namespace Workspace
                0.0, 0.0, 0.0, 1.0);
             // WPF multiplies row vectors, so the matrix is laid out transposed relative to the
             // column-vector form.
-            return (Vector3D.Multiply(left, matR));
+            return (Vector3D.Multiply(vector, matR));
         }
 
         public override void UpdateVisual(XElement xe)

@@ -138,11 +138,11 @@ namespace Workspace
         string[] splitString = labels[i].Split(':');
         string label = splitString.Length > 1 ? splitString[1] : splitString[0];
 
-        Marker rycast = m_MarkerList.Find(delegate(Marker m) { return m.ToString() == label; });
+        Marker marker = m_MarkerList.Find(delegate(Marker m) { return m.ToString() == label; });
 
         // Returns false as soon as a known marker is occluded; labels this subject lacks are
         // ignored.
-        if(rycast!=null && o[i])
+        if(marker!=null && o[i])
             return false;
       }
 
@@ -166,18 +166,18 @@ namespace Workspace
         string[] splitString = labels[i].Split(':');
         string label = splitString.Length > 1 ? splitString[1] : splitString[0];
 
-        Marker rycast = m_MarkerList.Find(delegate(Marker m) { return m.ToString() == label; });
+        Marker marker = m_MarkerList.Find(delegate(Marker m) { return m.ToString() == label; });
 
-        if (rycast != null)
+        if (marker != null)
         {
           // An invalid point marks the marker occluded for this frame.
-          rycast.NewFrameAvailable(points[i].X, points[i].Y, points[i].Z, !points[i].IsValid());
+          marker.NewFrameAvailable(points[i].X, points[i].Y, points[i].Z, !points[i].IsValid());
 
-          if (!rycast.m_bOccluded && rycast.m_LastPosition != null)
+          if (!marker.m_bOccluded && marker.m_LastPosition != null)
           {
-            m_AvgPos[0] += rycast.m_LastPosition[0];
-            m_AvgPos[1] += rycast.m_LastPosition[1];
-            m_AvgPos[2] += rycast.m_LastPosition[2];
+            m_AvgPos[0] += marker.m_LastPosition[0];
+            m_AvgPos[1] += marker.m_LastPosition[1];
+            m_AvgPos[2] += marker.m_LastPosition[2];
             ++numPos;
           }
         }

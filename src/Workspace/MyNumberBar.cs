@@ -33,9 +33,8 @@ namespace Workspace
             // Tick labels have to end before this, the left edge of the Maximum label.
             double lastMaxX = ActualWidth - (ftext.Width / 2);
             
-            foreach (double d in Ticks)
+            foreach (double p in Ticks)
             {
-                double p = (double)d;
                 text = ((int)p).ToString();
                 ftext = new FormattedText(text, System.Globalization.CultureInfo.GetCultureInfo("en-us"),
                 FlowDirection.LeftToRight, new Typeface("Verdana"), 10, Brushes.White);

@@ -75,9 +75,9 @@ namespace Workspace
         /// <summary>
         /// Passing true removes every event. Passing false keeps the events marked Permanent.
         /// </summary>
-        public static void ClearEvents(bool bClearPermanetEvents)
+        public static void ClearEvents(bool bClearPermanentEvents)
         {
-            if (bClearPermanetEvents)
+            if (bClearPermanentEvents)
                 s_Events.Clear();
             else
             {
@@ -131,26 +131,25 @@ namespace Workspace
             // Bands are thirds of the height. Below, Left events go in the top third, Right in the
             // middle and Lower in the bottom. The lane variable picks the marker shape, not the
             // band.
-            Rect foot0 = new Rect(0, 0, ActualWidth, ActualHeight / 3);
-            Rect foot1 = new Rect(0, ActualHeight / 3, ActualWidth, ActualHeight / 3);
-            Rect general = new Rect(0, 2 * ActualHeight / 3, ActualWidth, ActualHeight / 3);
+            Rect leftBand = new Rect(0, 0, ActualWidth, ActualHeight / 3);
+            Rect rightBand = new Rect(0, ActualHeight / 3, ActualWidth, ActualHeight / 3);
+            Rect lowerBand = new Rect(0, 2 * ActualHeight / 3, ActualWidth, ActualHeight / 3);
 
             Color c0 = Color.FromArgb(128, 128, 0, 0);
             Color c1 = Color.FromArgb(128, 0, 128, 0);
             Color c2 = Color.FromArgb(128, 0, 0, 128);
 
-            dc.DrawRectangle(new SolidColorBrush(c0), null, foot0);
-            dc.DrawRectangle(new SolidColorBrush(c1), null, foot1);
-            dc.DrawRectangle(new SolidColorBrush(c2), null, general);
+            dc.DrawRectangle(new SolidColorBrush(c0), null, leftBand);
+            dc.DrawRectangle(new SolidColorBrush(c1), null, rightBand);
+            dc.DrawRectangle(new SolidColorBrush(c2), null, lowerBand);
 
             Pen p = new Pen(Brushes.White, 1);
             // White lines at both ends mark Minimum and Maximum.
             dc.DrawLine(p, new Point(0, 0), new Point(0, ActualHeight));
             dc.DrawLine(p, new Point(ActualWidth, 0), new Point(ActualWidth, ActualHeight));
 
-            foreach (double d in Ticks)
+            foreach (double t in Ticks)
             {
-                double t = (double)d;
                 double x = ActualWidth * (t - Minimum) / (Maximum - Minimum);
                 dc.DrawLine(p, new Point(x, 0), new Point(x, ActualHeight));
             }
@@ -220,29 +219,29 @@ namespace Workspace
                 if (y >= 0 && lane >= 0)
                 {
                     PolyLineSegment polyLineSegment = new PolyLineSegment();
-                    double[,] vector = null;
+                    double[,] symbol = null;
 
                     switch (lane)
                     {
                         case 0:
-                            vector = s_FootContactSymbol;
+                            symbol = s_FootContactSymbol;
                             break;
 
                         case 1:
-                            vector = s_FootOffSymbol;
+                            symbol = s_FootOffSymbol;
                             break;
 
                         case 2:
-                            vector = s_GeneralSymbol;
+                            symbol = s_GeneralSymbol;
                             break;
 
                         case 3:
-                            vector = s_CustomEventSymbol;
+                            symbol = s_CustomEventSymbol;
                             break;
                     }
 
-                    for (int i = 0; i < vector.GetLength(0); i++)
-                        polyLineSegment.Points.Add(new Point(t + vector[i, 0], y + vector[i, 1]));
+                    for (int i = 0; i < symbol.GetLength(0); i++)
+                        polyLineSegment.Points.Add(new Point(t + symbol[i, 0], y + symbol[i, 1]));
 
                     PathFigure pathFigure = new PathFigure();
                     pathFigure.Segments.Add(polyLineSegment);

@@ -11,7 +11,6 @@ using System.Windows.Threading;
 using System.IO;
 using System.Xml;
 using System.Xml.Linq;
-using System.Linq;
 using Primitive3DSurfaces;
 
 namespace Workspace
@@ -21,7 +20,7 @@ namespace Workspace
     /// </summary>
     public class ValnebexCamera : WithPrimitive3D
     {
-        private Cone3D m_Cube = new Cone3D();
+        private Cone3D m_Cone = new Cone3D();
         public ValnebexCamera(ref XElement xml, ref ModelVisual3D v3d)
             : base(ref v3d, "CAMERA", "200 0 0", 255)
         {
@@ -29,7 +28,7 @@ namespace Workspace
             // failure; errors are swallowed so one bad entry does not stop the load.
             try
             {
-                IEnumerable<XElement> KeyFrames = xml.Descendants("KeyFrame").Select<XElement, XElement>(p => { return (XElement)p; });
+                IEnumerable<XElement> KeyFrames = xml.Descendants("KeyFrame");
                 if (KeyFrames.Count() > 0)
                 {
                     // Only the first key frame is used.
@@ -71,7 +70,7 @@ namespace Workspace
         }
         protected override Primitive3D Get3DPrimitive()
         {
-            return m_Cube;
+            return m_Cone;
         }
         /// <summary>
         /// The calibration file shares the recording's name with an .xcp extension; if it is absent
@@ -89,7 +88,7 @@ namespace Workspace
                 XmlReaderSettings settings = new XmlReaderSettings() { DtdProcessing = DtdProcessing.Ignore, XmlResolver = null };
                 using (XmlReader reader = XmlReader.Create(XCPPath, settings))
                     xdoc = XDocument.Load(reader);
-                IEnumerable<XElement> CameraElements = xdoc.Root.Descendants("Camera").Select<XElement, XElement>(p => { return (XElement)p; });
+                IEnumerable<XElement> CameraElements = xdoc.Root.Descendants("Camera");
                 cameras = new ValnebexCamera[CameraElements.Count()];
                 // Count and ElementAt re-walk the query each pass, making the loop quadratic in
                 // camera count.

@@ -1005,7 +1005,7 @@ namespace Workspace
                 // The label text is set only when both Name and Value attributes exist; otherwise
                 // the visuals get an empty string.
                 if (xe.Attribute("Name") != null && xe.Attribute("Value") != null)
-                    strValueName = string.Concat(xe.Attribute("Name").Value.ToString(), ": ", xe.Attribute("Value").Value.ToString());
+                    strValueName = string.Concat(xe.Attribute("Name").Value, ": ", xe.Attribute("Value").Value);
                 
                  
                 foreach (XElement elem in xe.Elements())
