@@ -45,7 +45,6 @@ Public Class GraphXMLPage
 
     Public Sub SetTitle(ByVal title As String)
         MyXML.@Title = title
-        Return
     End Sub
 
     Public Sub AddItem(ByRef qvi As QuickViewItem)
@@ -53,13 +52,13 @@ Public Class GraphXMLPage
     End Sub
 
     Public Sub RemoveItem(ByRef qvi As QuickViewItem)
-        Dim _N As String = qvi.Name()
+        Dim itemName As String = qvi.Name()
 
         ' Descendants also finds nested Graph elements. Only the first one whose Name matches is
         ' removed, so with duplicate names the later ones stay. No match leaves the page
         ' unchanged.
         Dim _result = From graph In MyXML.Descendants("Graph") _
-                      Where graph.@Name = _N _
+                      Where graph.@Name = itemName _
                       Select graph
 
         If _result.Count > 0 Then
@@ -165,8 +164,7 @@ Public Class QuickViewItem
                                         System.Globalization.NumberFormatInfo.InvariantInfo)
         ' Colour is stored as three space-separated bytes, e.g. "255 128 0". Any other number of
         ' parts leaves Colour unset. A part above 255 or not a number makes Byte.Parse throw.
-        Dim _tempColour = If(xe.@Colour, "0 0 0")
-        Dim _rgb() As String = _tempColour.Split(New Char() {" "c})
+        Dim _rgb() As String = If(xe.@Colour, "0 0 0").Split(New Char() {" "c})
         If _rgb.Length = 3 Then
             Me.Colour = Color.FromRgb(Byte.Parse(_rgb(0)), Byte.Parse(_rgb(1)), Byte.Parse(_rgb(2)))
         End If
