@@ -116,31 +116,31 @@ Public Class GraphLayout
                 p.@Row = (r + 1).ToString _
                 Select p
 
-                Dim GP As XElement
+                Dim graphItem As XElement
                 ' A missing cell gets a default GraphItem appended to MyXE, so building the
                 ' layout changes the XML. If a cell has duplicate items, only the first is
                 ' used.
                 If CheckItems.Count = 0 Then
                     Dim NewItem As XElement = <GraphItem Row=<%= r + 1 %> Col=<%= c + 1 %> Title="GRAPH TITLE" XMin="0" XMax="100" YMin="0" YMax="100"></GraphItem>
 
-                    GP = New XElement(NewItem)
-                    MyXE.Add(GP)
+                    graphItem = New XElement(NewItem)
+                    MyXE.Add(graphItem)
                 Else
-                    GP = CheckItems(0)
+                    graphItem = CheckItems(0)
                 End If
 
-                Dim xg As New GraphPage2D(MyVariableList, New GraphXMLPage(GP))
+                Dim graph As New GraphPage2D(MyVariableList, New GraphXMLPage(graphItem))
 
-                GraphArea.Children.Add(xg)
-                xg.SetValue(Grid.ColumnProperty, c)
-                xg.SetValue(Grid.RowProperty, r)
-                xg.HorizontalAlignment = Windows.HorizontalAlignment.Stretch
-                xg.VerticalAlignment = Windows.VerticalAlignment.Stretch
+                GraphArea.Children.Add(graph)
+                graph.SetValue(Grid.ColumnProperty, c)
+                graph.SetValue(Grid.RowProperty, r)
+                graph.HorizontalAlignment = Windows.HorizontalAlignment.Stretch
+                graph.VerticalAlignment = Windows.VerticalAlignment.Stretch
 
                 ' The combos were set before this graph existed, so it takes their events here.
-                xg.SetStartEvent(CType(StartEventCombo.SelectedIndex, EEventTypes))
-                xg.SetEndEvent(CType(EndEventCombo.SelectedIndex, EEventTypes))
-                xg.Init()
+                graph.SetStartEvent(CType(StartEventCombo.SelectedIndex, EEventTypes))
+                graph.SetEndEvent(CType(EndEventCombo.SelectedIndex, EEventTypes))
+                graph.Init()
             Next r
         Next c
         ' Keeps the current edit state for the rebuilt graphs. The buttons are visible by
