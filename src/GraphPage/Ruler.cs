@@ -103,15 +103,15 @@ namespace GraphPage
             for (int i = 0; i < tickValues.Length; ++i)
             {
                 // Create tick mark
-                TickMark TickMark = new TickMark(!Horizontal, TickSize);
-                TickMark.Stroke = Brushes.Black;
+                TickMark tickMark = new TickMark(!Horizontal, TickSize);
+                tickMark.Stroke = Brushes.Black;
 
                 // Configure binding for tick mark
                 parentDimensionBinding = new Binding(Horizontal ? "ActualHeight" : "ActualWidth");
                 parentDimensionBinding.Source = this;
 
                 // Place tick's width/height to equal parent's height for horizontal/vertical ticks
-                TickMark.SetBinding(Horizontal ? TickMark.HeightProperty : TickMark.WidthProperty, parentDimensionBinding);
+                tickMark.SetBinding(Horizontal ? TickMark.HeightProperty : TickMark.WidthProperty, parentDimensionBinding);
 
                 newDimensionBinding = new Binding(Horizontal ? "ActualWidth" : "ActualHeight");
                 newDimensionBinding.Source = this;
@@ -122,10 +122,10 @@ namespace GraphPage
                 // the ruler resizes.
                 newDimensionBinding.Converter = new TickMarkPositionConverter(Horizontal ? fraction : 1.0 - fraction);
 
-                TickMark.SetBinding(TickMark.PositionProperty, newDimensionBinding);
+                tickMark.SetBinding(TickMark.PositionProperty, newDimensionBinding);
 
                 // Add tick mark
-                Children.Add(TickMark);
+                Children.Add(tickMark);
                 
                 // Create the label
                 TextBlock label = new TextBlock();
@@ -134,7 +134,7 @@ namespace GraphPage
                 // margin below then centres it.
                 label.SetBinding(Horizontal ? Canvas.LeftProperty : Canvas.TopProperty, newDimensionBinding);
                 if (!Horizontal)
-                    label.SetValue(Canvas.RightProperty, (double)TickSize + 1.0);
+                    label.SetValue(Canvas.RightProperty, TickSize + 1.0);
 
                 // This binding has the 'label' textblock look at itself (the height/width)
                 // and then formats its margin so that the text is centered on the tickmark
