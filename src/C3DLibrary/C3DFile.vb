@@ -55,10 +55,10 @@ Public Class C3DFile
             MyName = GetEncodedString(data, index + 2, count)
             index += (count + 2)
 
-            Dim x As UInt16 = BitConverter.ToUInt16(data, index)
+            Dim sectionSize As UInt16 = BitConverter.ToUInt16(data, index)
             count = data(index + 2)
             MyDescription = GetEncodedString(data, index + 3, count)
-            index += x
+            index += sectionSize
         End Sub
         Public Sub New(groupName As String, ID As Byte)
             MyName = groupName
@@ -152,14 +152,14 @@ Public Class C3DFile
             Dim endPosition As Integer  ' Specifies where parameter section ends
 
             ' READ NAME
-            Dim x As Byte = data(index)
-            If x > 128 Then
-                x = 256 - x
+            Dim textLength As Byte = data(index)
+            If textLength > 128 Then
+                textLength = 256 - textLength
                 MyIsLocked = True
             End If
             MyGroupID = data(index + 1)
-            MyName = GetEncodedString(data, index + 2, x)
-            index += (x + 2)
+            MyName = GetEncodedString(data, index + 2, textLength)
+            index += (textLength + 2)
 
             ' READ AND SKIP OVER SIZE OF THIS SECTION
             endPosition = index + BitConverter.ToUInt16(data, index)
@@ -260,8 +260,8 @@ Public Class C3DFile
             End If
 
             ' READ DESCRIPTION
-            x = data(index)
-            MyDescription = GetEncodedString(data, index + 1, x)
+            textLength = data(index)
+            MyDescription = GetEncodedString(data, index + 1, textLength)
             index = endPosition
         End Sub
         Private Function ExtractStringAndAdjustIndex(ByRef index As Integer, ByRef data() As Byte, len As Integer) As String
@@ -919,8 +919,8 @@ Public Class C3DFile
             End Select
 
             ' READ THROUGH REMAINING DATA
-            Dim nextParamStart As UShort = BitConverter.ToUInt16(MyC3DData, 2)  '256
-            Dim nextRecord As UShort = BitConverter.ToUInt16(MyC3DData, 4)      '257 data
+            Dim pointCount As UShort = BitConverter.ToUInt16(MyC3DData, 2)  '256
+            Dim analogSamplesPerFrame As UShort = BitConverter.ToUInt16(MyC3DData, 4)      '257 data
             MyStartFrame = BitConverter.ToUInt16(MyC3DData, 6)
             MyEndFrame = BitConverter.ToUInt16(MyC3DData, 8)
             MyVideoScale = ToSingle(MyC3DData, 12)                              '500
@@ -980,9 +980,9 @@ Public Class C3DFile
             Dim n As Integer = GetParameterLength("POINT", "TYPE_GROUPS")
             ReDim MyTypeGroups(n - 1)
             For i = 0 To n - 1
-                Dim tgd() As String = GetParameterValue("POINT", "TYPE_GROUPS", i, Nothing)
-                If tgd IsNot Nothing Then
-                    MyTypeGroups(i) = New C3DTypeGroup(tgd(1), tgd(0), Me)
+                Dim typeGroupNames() As String = GetParameterValue("POINT", "TYPE_GROUPS", i, Nothing)
+                If typeGroupNames IsNot Nothing Then
+                    MyTypeGroups(i) = New C3DTypeGroup(typeGroupNames(1), typeGroupNames(0), Me)
                 End If
             Next
 
@@ -1022,9 +1022,9 @@ Public Class C3DFile
             End If
             Dim afstr As String = GetParameterValue("ANALOG", "FORMAT", 0, "SIGNED").ToString
             MyAnalogFormat = If(afstr = "UNSIGNED", EC3DAnalogFormats.EC3D_UnsignedAnalog, EC3DAnalogFormats.EC3D_SignedAnalog)
-            Dim asize As Integer = If(UsesFloatingPoint, 4, 2)
+            Dim valueSize As Integer = If(UsesFloatingPoint, 4, 2)
 
-            MyBytesPerFrame = ((MyTrajectories.Length * 4) + (MyAnalogChannels.Length * MyAnalogToVideoRatio)) * asize
+            MyBytesPerFrame = ((MyTrajectories.Length * 4) + (MyAnalogChannels.Length * MyAnalogToVideoRatio)) * valueSize
 
             Dim startidx As Integer = CInt(GetParameterValue("POINT", "DATA_START", 0, DataStart))
             If startidx <> DataStart Then
@@ -1037,11 +1037,11 @@ Public Class C3DFile
             index = 512 * (DataStart - 1)
             For Each traj As C3DTrajectory In MyTrajectories
                 traj.DataStartIndex = index
-                index += (asize * 4)
+                index += (valueSize * 4)
             Next
             For Each achan As C3DAnalogChannel In MyAnalogChannels
                 achan.DataStartIndex = index
-                index += (asize * MyAnalogToVideoRatio)
+                index += (valueSize * MyAnalogToVideoRatio)
             Next
 
         Catch ex As Exception
@@ -1179,9 +1179,9 @@ Public Class C3DFile
         End If
         Return MyInvalidTrajectory
     End Function
-    Public Function GetTrajectory(TracjetoryIndex As Integer) As C3DTrajectory
-        If TracjetoryIndex >= 0 AndAlso TracjetoryIndex < MyTrajectories.Length Then
-            Return MyTrajectories(TracjetoryIndex)
+    Public Function GetTrajectory(TrajectoryIndex As Integer) As C3DTrajectory
+        If TrajectoryIndex >= 0 AndAlso TrajectoryIndex < MyTrajectories.Length Then
+            Return MyTrajectories(TrajectoryIndex)
         End If
         Return MyInvalidTrajectory
     End Function
