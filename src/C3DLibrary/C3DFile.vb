@@ -854,13 +854,13 @@ Public Class C3DFile
 
             ' PREVENT FROM GENERATING NEGATIVE INFINITY VALUES
             If MyDataFormat = EC3DDataFormats.DEC Then
-                If byteArr(0) <> CType(0, Byte) OrElse _
-                    byteArr(1) <> CType(0, Byte) OrElse _
-                    byteArr(2) <> CType(0, Byte) OrElse _
-                    byteArr(3) <> CType(0, Byte) Then
+                If byteArr(0) <> 0 OrElse _
+                    byteArr(1) <> 0 OrElse _
+                    byteArr(2) <> 0 OrElse _
+                    byteArr(3) <> 0 Then
 
-                    If byteArr(3) = CType(0, Byte) Then
-                        byteArr(3) = CType(255, Byte)
+                    If byteArr(3) = 0 Then
+                        byteArr(3) = 255
                     Else
                         byteArr(3) -= 1
                     End If
@@ -908,11 +908,11 @@ Public Class C3DFile
             End If
 
             Select Case MyC3DData(index + 3)
-                Case CType(84, Byte) ' "T" For PC format
+                Case 84 ' "T" For PC format
                     MyDataFormat = EC3DDataFormats.PC
-                Case CType(85, Byte) ' "U" Digital Equipment Corp.
+                Case 85 ' "U" Digital Equipment Corp.
                     MyDataFormat = EC3DDataFormats.DEC
-                Case CType(86, Byte) ' "V" MIPS PROCESSOR
+                Case 86 ' "V" MIPS PROCESSOR
                     MyDataFormat = EC3DDataFormats.MIPS
                 Case Else
                     Throw New Exception("UNKNOWN DATA FORMAT - INVALID C3D FILE")
@@ -1058,8 +1058,8 @@ Public Class C3DFile
         Try
             ' SET (OR ADD) THESE PARAMETERS BEFORE MEASURING; DATA_START KEEPS ITS SIZE WHEN ITS VALUE IS SET BELOW
             SetParameterValue("POINT", "DATA_START", 0)
-            SetParameterValue("POINT", "USED", CInt(MyTrajectories.Length))
-            SetParameterValue("ANALOG", "USED", CInt(MyAnalogChannels.Length))
+            SetParameterValue("POINT", "USED", MyTrajectories.Length)
+            SetParameterValue("ANALOG", "USED", MyAnalogChannels.Length)
             SetParameterValue("EVENT", "USED", MyEvents.Length)
             SetParameterValue("POINT", "SCALE", -Math.Abs(MyVideoScale))    ' DATA IS ALWAYS WRITTEN AS FLOATS
 

@@ -118,10 +118,10 @@ Public Class C3DTrajectory
         ReadData()
         ' The frame number is absolute. Output is always four 4-byte floats in the order X, Y, Z,
         ' residual, even when the source used integers.
-        file.Write(System.BitConverter.GetBytes(CType(MyRXYZ(1)(videoFrame - MyFile.StartFrame), Single)), 0, 4)
-        file.Write(System.BitConverter.GetBytes(CType(MyRXYZ(2)(videoFrame - MyFile.StartFrame), Single)), 0, 4)
-        file.Write(System.BitConverter.GetBytes(CType(MyRXYZ(3)(videoFrame - MyFile.StartFrame), Single)), 0, 4)
-        file.Write(System.BitConverter.GetBytes(CType(MyRXYZ(0)(videoFrame - MyFile.StartFrame), Single)), 0, 4)
+        file.Write(System.BitConverter.GetBytes(MyRXYZ(1)(videoFrame - MyFile.StartFrame)), 0, 4)
+        file.Write(System.BitConverter.GetBytes(MyRXYZ(2)(videoFrame - MyFile.StartFrame)), 0, 4)
+        file.Write(System.BitConverter.GetBytes(MyRXYZ(3)(videoFrame - MyFile.StartFrame)), 0, 4)
+        file.Write(System.BitConverter.GetBytes(MyRXYZ(0)(videoFrame - MyFile.StartFrame)), 0, 4)
     End Sub
 
     Private Function CreateTrajectoryComponent(ByVal component As EC3DTrajectoryComponent, ByVal index As Integer) As C3DType
