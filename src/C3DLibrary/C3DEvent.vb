@@ -45,31 +45,31 @@ Public Class C3DEvent
         Select Case ev.Type
             Case EC3DValnebexEventTypes.LeftFootContact
                 ContextIndex = 0
-                IconIndex = 1
+                IconIndex = C3D_FootContactID
             Case EC3DValnebexEventTypes.LeftFootOff
                 ContextIndex = 0
-                IconIndex = 2
+                IconIndex = C3D_FootOffID
             Case EC3DValnebexEventTypes.LeftGeneral
                 ContextIndex = 0
-                IconIndex = 0
+                IconIndex = C3D_GeneralID
             Case EC3DValnebexEventTypes.RightFootContact
                 ContextIndex = 1
-                IconIndex = 1
+                IconIndex = C3D_FootContactID
             Case EC3DValnebexEventTypes.RightFootOff
                 ContextIndex = 1
-                IconIndex = 2
+                IconIndex = C3D_FootOffID
             Case EC3DValnebexEventTypes.RightGeneral
                 ContextIndex = 1
-                IconIndex = 0
+                IconIndex = C3D_GeneralID
             Case EC3DValnebexEventTypes.GeneralFootContact
                 ContextIndex = 2
-                IconIndex = 1
+                IconIndex = C3D_FootContactID
             Case EC3DValnebexEventTypes.GeneralFootOff
                 ContextIndex = 2
-                IconIndex = 2
+                IconIndex = C3D_FootOffID
             Case EC3DValnebexEventTypes.GeneralGeneral
                 ContextIndex = 2
-                IconIndex = 0
+                IconIndex = C3D_GeneralID
         End Select
         ' Each TIMES entry is a pair. Time reads only the second element, so the first is written
         ' as 0.
@@ -110,7 +110,7 @@ Public Class C3DEvent
             Dim ev As C3DAddEvent = obj
             Dim thisTime As Single = Me.Time
             ' Written as Not (>=) and Not (<=) so that a NaN time never matches.
-            If ev.Type <> Me.Type OrElse Not (ev.Time >= (thisTime - 0.0001F)) OrElse Not (ev.Time <= (thisTime + 0.0001F)) Then Return False
+            If ev.Type <> Me.Type OrElse Not (ev.Time >= (thisTime - C3D_EVENT_TIME_TOLERANCE_IN_SECONDS)) OrElse Not (ev.Time <= (thisTime + C3D_EVENT_TIME_TOLERANCE_IN_SECONDS)) Then Return False
             Return True
         End If
         Return False
@@ -176,9 +176,9 @@ Public Class C3DEvent
                 Select Case IconI
                     ' Inverts the constructor's mapping as ContextI * 3 plus 0 for contact, 1 for
                     ' off and 2 for general. Right foot off is 1 * 3 + 1 = 4.
-                    Case 0 : Return ContextI * 3 + 2
-                    Case 1 : Return ContextI * 3
-                    Case 2 : Return ContextI * 3 + 1
+                    Case C3D_GeneralID : Return ContextI * 3 + 2
+                    Case C3D_FootContactID : Return ContextI * 3
+                    Case C3D_FootOffID : Return ContextI * 3 + 1
                 End Select
             End If
             Return EC3DValnebexEventTypes.None

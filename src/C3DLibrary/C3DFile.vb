@@ -1091,7 +1091,7 @@ Public Class C3DFile
             ' SAVE SIGNIFICANT INTEGER VALUE 12345 INTO PROPER LOCATION
             '   (NEED TO REMEMBER TO DO THIS EACH TIME DATA IS READ/SAVED)
             outFile.Seek(298, SeekOrigin.Begin)                    ' MOVE TO APPROPRIATE LOCATION
-            outFile.Write(BitConverter.GetBytes(CType(12345US, UShort)), 0, 2)
+            outFile.Write(BitConverter.GetBytes(C3D_VALNEBEX_KEY_AT_149), 0, 2)
             While outFile.Length Mod 512 <> 0
                 outFile.WriteByte(0)
             End While
