@@ -226,7 +226,6 @@ Public Class C3DFile
 
                     Case 1
                         ReDim MyValues(MyDimensionSizes(0) - 1)
-                        ReDim MyValues(MyDimensionSizes(0) - 1)
                         Dim i As Integer
                         For i = 0 To MyDimensionSizes(0) - 1
                             MyValues(i) = ExtractValueAndAdjustIndex(index, data, numType)
