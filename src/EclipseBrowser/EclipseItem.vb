@@ -32,7 +32,7 @@ Imports C3DLibrary
     Function C3DExists() As Boolean
         ' Looks in MyFolder for MyName plus the third entry of ExtensionsList. The extensions
         ' recorded for this item are not consulted.
-        Return File.Exists(Path.Combine(MyFolder, MyName + ExtensionsList(2)))
+        Return File.Exists(Path.Combine(MyFolder, MyName + ExtensionsList(EFileExtensions.C3D)))
     End Function
 
     Public Property SearchAlsoParentENFFiles() As Boolean
@@ -221,7 +221,7 @@ Imports C3DLibrary
     ''' all. If side files exist but none match, the type stays unknown.
     ''' </summary>
     Private Sub SetNodeType()
-        Dim foundFiles() As fileData = FastDirectoryEnumerator.GetFiles(MyFolder, MyName & ".*" & ExtensionsList(9), SearchOption.TopDirectoryOnly)
+        Dim foundFiles() As FileData = FastDirectoryEnumerator.GetFiles(MyFolder, MyName & ".*" & ExtensionsList(EFileExtensions.ENF), SearchOption.TopDirectoryOnly)
         Dim i As Integer, sType As String, MyENF As ENFFile
         If foundFiles.Length > 0 Then
             For i = 0 To foundFiles.Length - 1

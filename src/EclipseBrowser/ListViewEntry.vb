@@ -602,7 +602,7 @@ Module ListViewEntryModule
                     MyENFPath = Path.Combine(GetPath, MyName)
                 Else : MyENFPath = GetPath()
                 End If
-                MyENFPath = MyENFPath & "." & GetNodeTypeString() & ExtensionsList(9)
+                MyENFPath = MyENFPath & "." & GetNodeTypeString() & ExtensionsList(EFileExtensions.ENF)
             End If
 
             Try
@@ -750,7 +750,7 @@ Module ListViewEntryModule
                 ' the caller is told False.
                 Try
                     IO.File.Move(dat.Path, newExt)
-                    If oldExt = ExtensionsList(9) Then MyENFPath = newExt
+                    If oldExt = ExtensionsList(EFileExtensions.ENF) Then MyENFPath = newExt
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, "Rename failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return False
@@ -933,7 +933,7 @@ Module ListViewEntryModule
             'NOTE: We only do this if directed to do so by argument (bDisplayInList = FALSE if we are importing
             'a study and do not want to add trial files to the database, but just want to discover the study type)
             If MyType = ENodeTypes.EUnknownNode AndAlso bDisplayInList Then
-                For Each fd As FileData In FastDirectoryEnumerator.EnumerateFiles(folderPath, "*" & ExtensionsList(9))
+                For Each fd As FileData In FastDirectoryEnumerator.EnumerateFiles(folderPath, "*" & ExtensionsList(EFileExtensions.ENF))
                     Dim type As ENodeTypes
                     type = FindNodeType(fd)
                     ' A folder-level metadata file with a different stem is renamed to the

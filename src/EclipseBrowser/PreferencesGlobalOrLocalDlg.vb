@@ -107,7 +107,7 @@ Public Class PreferencesGlobalOrLocalDlg
                     Directory.CreateDirectory(Name)
                     ' The marker file is named after its own folder, e.g. folder "Proj" gets
                     ' "Proj\Proj" plus ExtensionsList(9).
-                    Dim f As String = Path.Combine(Name, Path.GetFileName(Name) & ExtensionsList(9))
+                    Dim f As String = Path.Combine(Name, Path.GetFileName(Name) & ExtensionsList(EFileExtensions.ENF))
                     Dim s As StreamWriter = File.CreateText(f)
                     s.Close()
                     Dim db As New Preferences.EclipseDatabase(f)
@@ -129,7 +129,7 @@ Public Class PreferencesGlobalOrLocalDlg
             If res = Windows.Forms.DialogResult.OK Then
                 ' A folder counts as a database only if it holds a marker file named after the
                 ' folder.
-                Dim f As String = IO.Path.Combine(fb.SelectedPath, Path.GetFileName(fb.SelectedPath) & ExtensionsList(9))
+                Dim f As String = IO.Path.Combine(fb.SelectedPath, Path.GetFileName(fb.SelectedPath) & ExtensionsList(EFileExtensions.ENF))
                 If Not File.Exists(f) Then
                     If MessageBox.Show("The folder """ & Path.GetFileName(fb.SelectedPath) & """ is not an Eclipse Database." & vbCrLf & _
                                        "Would you like to register it anyway?", "Register?", _

@@ -95,7 +95,7 @@ Class SearchC3D
     Friend Overrides Function GetCreationDate(ByRef item As EclipseItem) As SType
         ' The dates describe the file entry, not data inside the C3D. If the file is missing, the
         ' result is Unknown instead of an exception.
-        Dim c3dPath As String = IO.Path.Combine(item.Folder, item.Name & Globals.ExtensionsList(2))
+        Dim c3dPath As String = IO.Path.Combine(item.Folder, item.Name & Globals.ExtensionsList(EFileExtensions.C3D))
         If IO.File.Exists(c3dPath) Then
             Return New SDate(IO.File.GetCreationTime(c3dPath))
         Else
@@ -104,7 +104,7 @@ Class SearchC3D
     End Function
     Friend Overrides Function GetLastModifiedDate(ByRef item As EclipseItem) As SType
         ' This uses the same path as the creation date. A missing file gives Unknown.
-        Dim c3dPath As String = IO.Path.Combine(item.Folder, item.Name & Globals.ExtensionsList(2))
+        Dim c3dPath As String = IO.Path.Combine(item.Folder, item.Name & Globals.ExtensionsList(EFileExtensions.C3D))
         If IO.File.Exists(c3dPath) Then
             Return New SDate(IO.File.GetLastWriteTime(c3dPath))
         Else

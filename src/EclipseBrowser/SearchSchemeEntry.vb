@@ -148,7 +148,7 @@ Friend MustInherit Class SearchSchemeEntry
         ' A trial is first moved under the subject item from sessionItems that matches its
         ' SubjectName. This happens only when this entry targets the stereotype at index 6, so
         ' the parent walk below can reach that subject.
-        If item.NodeType = Globals.ENodeTypes.ETrial AndAlso StereoType = Globals.StereoTypeStrings(6) AndAlso sessionItems IsNot Nothing Then
+        If item.NodeType = Globals.ENodeTypes.ETrial AndAlso StereoType = Globals.StereoTypeStrings(Globals.ENodeTypes.ESubject) AndAlso sessionItems IsNot Nothing Then
             Dim subject As Integer = Array.IndexOf(sessionItems, item.SubjectName)
             If subject >= 0 AndAlso sessionItems(subject).NodeType = Globals.ENodeTypes.ESubject Then item.AssignNewParent(sessionItems(subject))
         End If

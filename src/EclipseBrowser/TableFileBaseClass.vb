@@ -71,7 +71,7 @@ End Class
 Friend Class ENFFile
     Inherits TableFileBaseClass
     Public Sub New(ByVal FilePath As String)
-        LoadFile(FilePath, ExtensionsList(9))
+        LoadFile(FilePath, ExtensionsList(EFileExtensions.ENF))
     End Sub
     ''' <summary>
     ''' Prefers the first file found matching name.&lt;token&gt; plus the extension. If none is
@@ -101,9 +101,9 @@ Friend Class MPFile
     ''' </summary>
     Public Sub New(ByVal FilePath As String, ByRef item As EclipseItem)
         Dim bRes As Boolean = True
-        If Not LoadFile(FilePath, ExtensionsList(7)) Then
+        If Not LoadFile(FilePath, ExtensionsList(EFileExtensions.MP)) Then
             MySubjectName = item.SubjectName
-            bRes = (Not String.IsNullOrEmpty(MySubjectName)) AndAlso LoadFile(Path.Combine(Path.GetDirectoryName(FilePath), MySubjectName), ExtensionsList(7))
+            bRes = (Not String.IsNullOrEmpty(MySubjectName)) AndAlso LoadFile(Path.Combine(Path.GetDirectoryName(FilePath), MySubjectName), ExtensionsList(EFileExtensions.MP))
         End If
         If Not bRes Then
             MySubjectName = ""
