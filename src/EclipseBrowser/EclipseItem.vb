@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Diagnostics
-Imports GlobalUtilities
 Imports FastDirectorySearch
 Imports C3DLibrary
 

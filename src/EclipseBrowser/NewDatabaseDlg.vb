@@ -1,5 +1,3 @@
-Imports System.IO
-
 Public Class NewDatabaseDlg
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
         Me.DialogResult = System.Windows.Forms.DialogResult.OK

@@ -1,7 +1,5 @@
 Imports GlobalUtilities
-Imports System.Reflection
 Imports System.Xml.Linq
-Imports Workspace.WorkSpace
 
 Module SearchableItems
 

@@ -1,7 +1,6 @@
 Option Explicit On
 Option Strict On
 
-Imports System.Xml
 Imports System.Xml.Linq
 
 ''' <summary>
