@@ -260,8 +260,7 @@ Module Globals
     Friend Function IsSubstring(ByRef mainString As String, ByRef subString As String)
         If mainString.Length < subString.Length Then Return False
         Dim str1 As String = mainString.Substring(0, subString.Length)
-        Dim str2 As String = subString
-        Return str1 = str2
+        Return str1 = subString
     End Function
 
     ''' <summary>

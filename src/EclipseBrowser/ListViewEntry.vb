@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Text
 Imports FastDirectorySearch
 Module ListViewEntryModule
     ''' <summary>
@@ -676,8 +675,6 @@ Module ListViewEntryModule
                 Dim curSection As String = ""
                 Dim lhs As String = ""
                 Dim rhs As String = ""
-                Dim ascii1 As Encoding = Encoding.ASCII
-                Dim ascii2 As Encoding = Encoding.Unicode
                 Dim l As Integer
                 Do
                     textString = s1.ReadLine
@@ -911,7 +908,7 @@ Module ListViewEntryModule
                                                                 IO.SearchOption.TopDirectoryOnly)
             Dim ext As EFileExtensions
             For Each fd As FileData In fds
-                ext = CType(Array.IndexOf(ExtensionsList, IO.Path.GetExtension(fd.Name).ToLower), Integer)
+                ext = Array.IndexOf(ExtensionsList, IO.Path.GetExtension(fd.Name).ToLower)
                 Select Case ext
                     Case EFileExtensions.ENF
                         Dim type As ENodeTypes

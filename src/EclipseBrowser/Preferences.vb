@@ -762,8 +762,7 @@ Module Preferences
                     End If
                 End If
             Next
-            Dim stringValue As EclipseDatabase = EclipseDatabase.Find(xeXML.@Startup)
-            StartupDatabase = If(stringValue IsNot Nothing, stringValue, Nothing)
+            StartupDatabase = EclipseDatabase.Find(xeXML.@Startup)
         End If
         RegisteredEclipseDatabases.Sort()
     End Sub

@@ -23,8 +23,7 @@ Class SearchC3D
     End Function
     Friend Overrides Function GetParameter(ByRef item As EclipseItem, ByVal groupName As String, ByVal paramName As String, Optional ByVal searchUpwards As Boolean = False) As SType
         ' searchUpwards is not used here, so only the trial's own C3D parameters are read.
-        Dim stypes As Object = item.C3D.GetParameterValue(groupName, paramName, 0, Nothing)
-        Return SType.CreateType(stypes)
+        Return SType.CreateType(item.C3D.GetParameterValue(groupName, paramName, 0, Nothing))
     End Function
 
     ''' <summary>

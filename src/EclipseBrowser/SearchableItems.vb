@@ -149,8 +149,7 @@ Module SearchableItems
 
                 Return MyXE.@STEREOTYPE
             End If
-            Dim tS As String = Utils.GetString(MyXE.Parent.@STEREOTYPE, "")
-            Return tS
+            Return Utils.GetString(MyXE.Parent.@STEREOTYPE, "")
         End Function
 
         ''' <summary>

@@ -78,8 +78,7 @@ Friend Class ENFFile
     ''' </summary>
     Public Overrides Function GetFileName(ByVal FilePath As String, ByVal Extension As String) As String
         For Each file As fileData In FastDirectoryEnumerator.EnumerateFiles(Path.GetDirectoryName(FilePath), Path.GetFileName(FilePath) & ".*" & Extension)
-            Dim Filename As String = file.Path
-            Return Filename
+            Return file.Path
         Next
         Return MyBase.GetFileName(FilePath, Extension)
     End Function
