@@ -26,9 +26,9 @@ Public Class EnterTextDialog
                 idx -= 1
             End While
             If idx < (LastUsedString.Length - 1) Then
-                Dim int As Decimal = Convert.ToDecimal(LastUsedString.Substring(idx + 1))
+                Dim number As Decimal = Convert.ToDecimal(LastUsedString.Substring(idx + 1))
                 ' The raised value is stored back, so reopening without OK raises it again.
-                LastUsedString = LastUsedString.Substring(0, idx + 1) & (int + 1).ToString(New String("0"c, LastUsedString.Length - idx - 1))
+                LastUsedString = LastUsedString.Substring(0, idx + 1) & (number + 1).ToString(New String("0"c, LastUsedString.Length - idx - 1))
             End If
             Me.TextBox.Text = LastUsedString
         End If

@@ -730,7 +730,7 @@ Module ListViewEntryModule
 
         Protected Function RenameAllFilesInFolder(ByVal folderPath As String, ByVal oldName As String, ByVal newName As String) As Boolean
             Dim oldStem As String
-            Dim oldExt, newExt As String
+            Dim oldExt, newPath As String
             For Each dat As FastDirectorySearch.FileData In FastDirectoryEnumerator.EnumerateFiles(folderPath, oldName & ".*")
                 oldStem = Path.GetFileNameWithoutExtension(dat.Name)
                 oldExt = Path.GetExtension(dat.Name).ToLower
@@ -741,13 +741,13 @@ Module ListViewEntryModule
                     ' becomes "run.2.c3d", with the final extension lowercased.
                     oldStem = Path.GetFileNameWithoutExtension(oldStem)
                 End If
-                newExt = Path.GetDirectoryName(dat.Path) & _
+                newPath = Path.GetDirectoryName(dat.Path) & _
                          Path.DirectorySeparatorChar & newName & oldSecondExt & oldExt
                 ' Stops at the first failed move. Files already moved keep their new names, and
                 ' the caller is told False.
                 Try
-                    IO.File.Move(dat.Path, newExt)
-                    If oldExt = ExtensionsList(EFileExtensions.ENF) Then MyENFPath = newExt
+                    IO.File.Move(dat.Path, newPath)
+                    If oldExt = ExtensionsList(EFileExtensions.ENF) Then MyENFPath = newPath
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, "Rename failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return False

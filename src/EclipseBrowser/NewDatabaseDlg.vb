@@ -11,7 +11,7 @@ Public Class NewDatabaseDlg
 
     Private Sub DatabaseNameTextBox_TextChanged(sender As Object, e As EventArgs) Handles DatabaseNameTextBox.TextChanged
         ' Set Enabled first, because the label's visibility on the next line is read back from it.
-        OK_Button.Enabled = HasIllegalCharacters()
+        OK_Button.Enabled = IsValidName()
         ErrLabel.Visible = Not OK_Button.Enabled
     End Sub
 
@@ -19,7 +19,7 @@ Public Class NewDatabaseDlg
     ''' Returns True only when the name is acceptable: none of the invalid file-name or path
     ''' characters and no dot. An empty name passes.
     ''' </summary>
-    Private Function HasIllegalCharacters() As Boolean
+    Private Function IsValidName() As Boolean
         For Each c As Char In System.IO.Path.GetInvalidFileNameChars()
             If DatabaseNameTextBox.Text.Contains(CStr(c)) Then
                 Return False

@@ -501,7 +501,7 @@ Module Preferences
         Implements IComparable
 
         Private MyPath As String
-        Private MyLastOpenenedTime As Date = Nothing
+        Private MyLastOpenedTime As Date = Nothing
         Private MyPreferenceScheme As String = "Default"
 
         Public Shared Function Find(ByVal path As String) As EclipseDatabase
@@ -592,12 +592,12 @@ Module Preferences
 
         Public ReadOnly Property LastOpened() As Date
             Get
-                Return MyLastOpenenedTime
+                Return MyLastOpenedTime
             End Get
         End Property
 
         Public Sub SetTimeStamp()
-            MyLastOpenenedTime = Date.Now
+            MyLastOpenedTime = Date.Now
         End Sub
 
         Public Sub New(ByVal p As String)
@@ -610,7 +610,7 @@ Module Preferences
                 ' Parsed with the current culture, matching the ToString used in WriteXML, so a
                 ' file only reads back reliably under the same culture. A missing or unreadable
                 ' time is left at its default, and the scheme is still read.
-                DateTime.TryParse(xe.@LASTOPENED, MyLastOpenenedTime)
+                DateTime.TryParse(xe.@LASTOPENED, MyLastOpenedTime)
                 ' Loading from XML sets the scheme without reloading the layout.
                 MyPreferenceScheme = If(xe.@SCHEME, "Default")
             Catch ex As Exception
@@ -618,7 +618,7 @@ Module Preferences
         End Sub
 
         Public Function WriteXML() As XElement
-            Dim xs As New XElement(<EclipseDatabase PATH=<%= MyPath %> LASTOPENED=<%= MyLastOpenenedTime.ToString %> SCHEME=<%= MyPreferenceScheme %>/>)
+            Dim xs As New XElement(<EclipseDatabase PATH=<%= MyPath %> LASTOPENED=<%= MyLastOpenedTime.ToString %> SCHEME=<%= MyPreferenceScheme %>/>)
             Return xs
         End Function
 
@@ -641,10 +641,10 @@ Module Preferences
         Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
             Dim ed As EclipseDatabase = TryCast(obj, EclipseDatabase)
             If ed IsNot Nothing Then
-                If ed.MyLastOpenenedTime > Me.MyLastOpenenedTime Then
+                If ed.MyLastOpenedTime > Me.MyLastOpenedTime Then
                     Return 1
                 End If
-                If ed.MyLastOpenenedTime < Me.MyLastOpenenedTime Then
+                If ed.MyLastOpenedTime < Me.MyLastOpenedTime Then
                     Return -1
                 End If
             End If
@@ -685,8 +685,8 @@ Module Preferences
         ' Node types are built before any preferences are read, because ReadXML only updates
         ' existing entries. Each ENodeTypes value indexes both StereoTypeStrings and
         ' DefaultNodeTypeStrings, so both need an entry at that index.
-        For Each serialNumber As ENodeTypes In [Enum].GetValues(GetType(ENodeTypes))
-            NodeTypes.Add(New EclipseNodeType(Globals.StereoTypeStrings(serialNumber), DefaultNodeTypeStrings(serialNumber)))
+        For Each nodeType As ENodeTypes In [Enum].GetValues(GetType(ENodeTypes))
+            NodeTypes.Add(New EclipseNodeType(Globals.StereoTypeStrings(nodeType), DefaultNodeTypeStrings(nodeType)))
         Next
         SubjectMeasurementsModule.LoadXMLMapFile()
         Dim ReportFileName As String = My.Computer.FileSystem.SpecialDirectories.ProgramFiles

@@ -42,8 +42,8 @@ Public Class PreferencesDlg
     Private Sub PathTextBoxChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles WallTextureTB.TextChanged
         ' Late-bound Tag access. The sender's Tag must hold the EclipseExternalFilePath that this
         ' box edits.
-        Dim pathtext As Preferences.EclipseExternalFilePath = CType(sender.Tag, Preferences.EclipseExternalFilePath)
-        pathtext.FilePath = CType(sender, TextBox).Text
+        Dim externalPath As Preferences.EclipseExternalFilePath = CType(sender.Tag, Preferences.EclipseExternalFilePath)
+        externalPath.FilePath = CType(sender, TextBox).Text
     End Sub
 
     Public Sub PathButtonClicked(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -19,8 +19,8 @@ Public Class RemoveEclipseDatabase
     End Sub
 
     Private Sub RemoveEclipseDatabase_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        For Each tS As Preferences.EclipseDatabase In Preferences.RegisteredEclipseDatabases
-            DatabaseList.Items.Add(tS)
+        For Each db As Preferences.EclipseDatabase In Preferences.RegisteredEclipseDatabases
+            DatabaseList.Items.Add(db)
         Next
     End Sub
 End Class

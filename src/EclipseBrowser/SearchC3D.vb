@@ -57,26 +57,26 @@ Class SearchC3D
         Else
             If endEvent = C3DLibrary.EC3DValnebexEventTypes.NONE Then
                 'Value at each start event
-                Dim tmpEvent As Single() = item.C3D.GetEvents(startEvent)
+                Dim eventTimes As Single() = item.C3D.GetEvents(startEvent)
                 ' Each valid sample at an event is added on its own and no Calc follows, so there
                 ' is one value per event occurrence. An invalid sample means that event gives
                 ' nothing.
                 Dim c3dvalue As C3DLibrary.C3DType 'CASE startEvent = CHOSEN AND endEvent = NONE
-                For Each evnt As Single In tmpEvent
+                For Each evnt As Single In eventTimes
                     c3dvalue = trajectory.GetValueAt(evnt, comp)
                     If c3dvalue.IsValid Then searchObject.Add(c3dvalue.ToDouble)
                 Next
             Else
                 'Pairs
                 'Get event pairs
-                Dim tmpEventm As Single(,) = item.C3D.GetEventPairs(startEvent, endEvent)
+                Dim eventPairs As Single(,) = item.C3D.GetEventPairs(startEvent, endEvent)
                 ' Each row is one pair: column 0 is the start time and column 1 is the end time.
                 ' With no pairs, nothing is added.
-                For i As Integer = 0 To tmpEventm.GetLength(0) - 1
-                    Dim c3dNorm As C3DLibrary.C3DType() = trajectory.GetTimeNormalizedValuesBetween(tmpEventm(i, 0), tmpEventm(i, 1), 101, C3DLibrary.EC3DTrajectoryComponent.TIME_RELATIVE)
+                For i As Integer = 0 To eventPairs.GetLength(0) - 1
+                    Dim c3dNorm As C3DLibrary.C3DType() = trajectory.GetTimeNormalizedValuesBetween(eventPairs(i, 0), eventPairs(i, 1), 101, C3DLibrary.EC3DTrajectoryComponent.TIME_RELATIVE)
 
                     'Collect all the values of the event pair
-                    Dim values As C3DLibrary.C3DType() = trajectory.GetValuesBetween(tmpEventm(i, 0), tmpEventm(i, 1), comp)
+                    Dim values As C3DLibrary.C3DType() = trajectory.GetValuesBetween(eventPairs(i, 0), eventPairs(i, 1), comp)
                     ' AddBeforeCalc must come before Calc. Calling Calc inside the loop gives one
                     ' computed result per event pair, built only from that pair's valid samples.
                     For Each amp As C3DLibrary.C3DType In values

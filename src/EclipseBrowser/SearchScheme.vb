@@ -190,25 +190,25 @@ Friend Class SearchScheme
                 ' scanned below. Files are grouped by base name, so "walk01" with two trial
                 ' extensions is one item. A subject and a trial sharing a name become separate
                 ' items.
-                Dim SubFoldersFiles(-1) As EclipseItem
+                Dim folderFiles(-1) As EclipseItem
                 Dim bIsSubject As Boolean, bIsTrial As Boolean
-                For Each file As fileData In FastDirectoryEnumerator.EnumerateFiles(folder)
+                For Each file As FileData In FastDirectoryEnumerator.EnumerateFiles(folder)
                     Dim sExt As String = Path.GetExtension(file.Name)
                     bIsSubject = Array.IndexOf(SubjectExtensionList, sExt) >= 0
                     bIsTrial = Array.IndexOf(TrialExtensionList, sExt) >= 0
                     If bIsTrial Or bIsSubject Then
                         ' The lookup by path relies on EclipseItem.Equals accepting a string.
-                        Dim iIndex As Integer = Array.IndexOf(SubFoldersFiles, file.Path)
-                        If iIndex < 0 OrElse (bIsSubject AndAlso SubFoldersFiles(iIndex).NodeType <> ENodeTypes.ESubject) OrElse (bIsTrial AndAlso SubFoldersFiles(iIndex).NodeType <> ENodeTypes.ETrial) Then
-                            ReDim Preserve SubFoldersFiles(SubFoldersFiles.Length)
-                            SubFoldersFiles(SubFoldersFiles.Length - 1) = New EclipseItem(file.Path, item, MySchemeVariables)
+                        Dim iIndex As Integer = Array.IndexOf(folderFiles, file.Path)
+                        If iIndex < 0 OrElse (bIsSubject AndAlso folderFiles(iIndex).NodeType <> ENodeTypes.ESubject) OrElse (bIsTrial AndAlso folderFiles(iIndex).NodeType <> ENodeTypes.ETrial) Then
+                            ReDim Preserve folderFiles(folderFiles.Length)
+                            folderFiles(folderFiles.Length - 1) = New EclipseItem(file.Path, item, MySchemeVariables)
                         Else
-                            SubFoldersFiles(iIndex).AddExtension(sExt)
+                            folderFiles(iIndex).AddExtension(sExt)
                         End If
                     End If
                 Next file
                 Dim c As EclipseItem
-                For Each c In SubFoldersFiles
+                For Each c In folderFiles
                     If hostDlg.bIsCancelled Then
                         Return Nothing
                     End If
@@ -221,7 +221,7 @@ Friend Class SearchScheme
                             AsmSearchItemTotal += 1
                         Else
                             ' Sibling file items are passed in as the session items.
-                            If SearchItem(c, SubFoldersFiles) Then
+                            If SearchItem(c, folderFiles) Then
                                 If c.NodeType = returnType Then
                                     hostDlg.AddResult(c)
                                 Else

@@ -8,7 +8,7 @@ Imports GlobalUtilities
 Friend MustInherit Class SearchSchemeEntry
 
     Friend MustOverride Function SaveXML() As XElement
-    Friend MustOverride Function GetHTML(ByVal formast As Globals.ESearchItemFormat) As String
+    Friend MustOverride Function GetHTML(ByVal format As Globals.ESearchItemFormat) As String
     Protected Shared TextEntryName As String = "TextEntry"
     Protected Shared NumberEntryName As String = "NumberEntry"
     Protected Shared DateTimeEntryName As String = "DateTimeEntry"
@@ -144,7 +144,7 @@ Friend MustInherit Class SearchSchemeEntry
     Private Function PrepareSearch(ByRef item As EclipseItem, ByRef sessionItems() As EclipseItem) As Boolean
         Dim Res As SType
         Dim StereoType As String = MyXERef.GetStereoType()
-        Dim Asm As EclipseItem = item
+        Dim testedItem As EclipseItem = item
         ' A trial is first moved under the subject item from sessionItems that matches its
         ' SubjectName. This happens only when this entry targets the stereotype at index 6, so
         ' the parent walk below can reach that subject.
@@ -156,16 +156,16 @@ Friend MustInherit Class SearchSchemeEntry
         ' type matches. Reaching an item with no parent means no match, so the entry fails. An
         ' empty stereotype or "ALL" tests the item itself.
         If Not String.IsNullOrEmpty(StereoType) AndAlso StereoType <> "ALL" Then
-            Do Until StereoType = Globals.StereoTypeStrings(Asm.NodeType)
-                Asm = Asm.Parent
-                If Asm Is Nothing Then Return False
+            Do Until StereoType = Globals.StereoTypeStrings(testedItem.NodeType)
+                testedItem = testedItem.Parent
+                If testedItem Is Nothing Then Return False
             Loop
         End If
-        If Not MySearchObject.Exists(Asm) Then Return False
+        If Not MySearchObject.Exists(testedItem) Then Return False
         ' This flag is written on every call, so a search with a named stereotype resets it to
         ' False on that ancestor.
-        Asm.SearchAlsoParentENFFiles = StereoType = "ALL"
-        Res = DoSearch(Asm)
+        testedItem.SearchAlsoParentENFFiles = StereoType = "ALL"
+        Res = DoSearch(testedItem)
         If Res.IsValid() Then
             ' The result is always stored on the item passed in, even when an ancestor was
             ' tested.

@@ -77,7 +77,7 @@ Friend Class ENFFile
     ''' found, it uses the plain name with the extension swapped.
     ''' </summary>
     Public Overrides Function GetFileName(ByVal FilePath As String, ByVal Extension As String) As String
-        For Each file As fileData In FastDirectoryEnumerator.EnumerateFiles(Path.GetDirectoryName(FilePath), Path.GetFileName(FilePath) & ".*" & Extension)
+        For Each file As FileData In FastDirectoryEnumerator.EnumerateFiles(Path.GetDirectoryName(FilePath), Path.GetFileName(FilePath) & ".*" & Extension)
             Return file.Path
         Next
         Return MyBase.GetFileName(FilePath, Extension)
