@@ -103,9 +103,9 @@ Friend Class SearchScheme
             For Each entry As SearchSchemeEntry In MySearchSchemeEntries
                 Dim v As SearchSchemeEntry = entry
                 Do Until v Is Nothing
-                    Dim ht As Integer = Array.IndexOf(SearchOrder, v.MyXERef.GetStereoType)
-                    If ht > highestLevel Then
-                        highestLevel = ht
+                    Dim level As Integer = Array.IndexOf(SearchOrder, v.MyXERef.GetStereoType)
+                    If level > highestLevel Then
+                        highestLevel = level
                     End If
                     v = v.MyNextSchemeEntry
                 Loop
@@ -115,13 +115,13 @@ Friend Class SearchScheme
             If SearchOrder(highestLevel) = "ALL" Then
                 RecursiveSearch(folder, result, bCountOnly, hostDlg, parentItem, returnType, ENodeTypes.ETrial)
             Else
-                Dim ht As ENodeTypes = Array.IndexOf(StereoTypeStrings, SearchOrder(highestLevel))
+                Dim highestType As ENodeTypes = Array.IndexOf(StereoTypeStrings, SearchOrder(highestLevel))
                 ' If the return type lies deeper in SearchOrder than the deepest entry level, or
                 ' is not in SearchOrder, the search stops at the return type instead.
-                If Array.IndexOf(SearchOrder, MyReturnType) > Array.IndexOf(SearchOrder, StereoTypeStrings(ht)) OrElse Array.IndexOf(SearchOrder, MyReturnType) < 0 Then
-                    ht = returnType
+                If Array.IndexOf(SearchOrder, MyReturnType) > Array.IndexOf(SearchOrder, StereoTypeStrings(highestType)) OrElse Array.IndexOf(SearchOrder, MyReturnType) < 0 Then
+                    highestType = returnType
                 End If
-                RecursiveSearch(folder, result, bCountOnly, hostDlg, parentItem, returnType, ht)
+                RecursiveSearch(folder, result, bCountOnly, hostDlg, parentItem, returnType, highestType)
             End If
         End Sub
         ''' <summary>

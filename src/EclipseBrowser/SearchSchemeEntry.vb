@@ -78,8 +78,8 @@ Friend MustInherit Class SearchSchemeEntry
             ' Globals.AsmCurrentSearchScheme first, so at most one entry there is selected.
             ' Clearing does not recurse further, because False skips this loop.
             If value Then
-                For Each je As SearchSchemeEntry In Globals.AsmCurrentSearchScheme.MySearchSchemeEntries
-                    Dim Nse As SearchSchemeEntry = je
+                For Each head As SearchSchemeEntry In Globals.AsmCurrentSearchScheme.MySearchSchemeEntries
+                    Dim Nse As SearchSchemeEntry = head
                     Do While Nse IsNot Nothing
                         Nse.Selected = False
                         Nse = Nse.MyNextSchemeEntry
