@@ -2,7 +2,6 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Xml
 
-Imports ComponentInterfaces
 Imports SchemeWidget
 Imports Workspace
 

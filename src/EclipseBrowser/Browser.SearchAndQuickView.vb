@@ -1,4 +1,3 @@
-Imports ListViewEntryModule.ListViewEntry
 Imports GlobalUtilities
 Imports System.Management
 Imports Workspace

@@ -2,7 +2,6 @@ Option Strict Off
 Imports System.Windows.Forms
 Imports System.IO
 Imports System.Security.Cryptography
-Imports C3Dibrary
 Imports Workspace
 Imports GraphXML
 Imports GraphLayout
