@@ -1,9 +1,4 @@
-Imports System.Collections.Generic
-Imports System.Xml.Linq
-Imports Microsoft.VisualBasic
-Imports System
 Imports System.Runtime.InteropServices
-Imports Microsoft.Office.Interop
 Imports GlobalUtilities.Utils
 
 

@@ -1,16 +1,6 @@
-Imports System.ComponentModel
 Imports System.IO
-Imports System.Xml
-
-Imports SchemeWidget
-Imports Workspace
-
 Imports FastDirectorySearch
-
-Imports BrightIdeasSoftware
 Imports C3DLibrary
-Imports System.Drawing.Printing
-Imports VSControls
 
 Partial Public Class Browser
     Inherits UserControl

@@ -1,7 +1,4 @@
-Imports System.Xml
-Imports System.Windows.Forms.Integration
 Imports System.Management
-Imports BrightIdeasSoftware
 
 Partial Public Class Browser
   Inherits System.Windows.Forms.UserControl

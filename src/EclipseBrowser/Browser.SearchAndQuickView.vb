@@ -1,12 +1,8 @@
 Imports GlobalUtilities
 Imports System.Management
-Imports Workspace
 Imports C3DLibrary
 Imports System.Security.Principal
 Imports System.IO
-Imports System.Windows.Forms.Integration
-Imports GraphLayout
-Imports Microsoft.Office.Interop
 
 Partial Public Class Browser
     Inherits System.Windows.Forms.UserControl

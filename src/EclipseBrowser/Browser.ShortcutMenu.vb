@@ -1,13 +1,5 @@
 Option Strict Off
-Imports System.Windows.Forms
 Imports System.IO
-Imports System.Security.Cryptography
-Imports Workspace
-Imports GraphXML
-Imports GraphLayout
-Imports System.Management
-Imports FastDirectorySearch
-Imports GlobalUtilities
 Partial Public Class Browser
     Inherits System.Windows.Forms.UserControl
 

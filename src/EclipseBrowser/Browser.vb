@@ -1,8 +1,3 @@
-Imports System.IO
-Imports GraphLayout
-Imports BrightIdeasSoftware
-Imports SchemeWidget
-Imports Microsoft.Office.Interop
 Imports System.Runtime.InteropServices
 Imports System.Management
 

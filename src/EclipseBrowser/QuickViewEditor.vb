@@ -1,5 +1,3 @@
-Imports System.Xml.Linq
-Imports Workspace
 Imports GlobalUtilities
 
 
