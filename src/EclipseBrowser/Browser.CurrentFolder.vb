@@ -579,7 +579,7 @@ Partial Public Class Browser
 
             strPath = IO.Path.Combine(strPath, strClass)
             If Not IO.Directory.Exists(strPath) Then
-                CreateFolderNode(strPath, 1)
+                CreateFolderNode(strPath, ENodeTypes.EPatientClassification)
             End If
 
             ' Update the browser pane to show this new patient classification
@@ -587,7 +587,7 @@ Partial Public Class Browser
 
             strPath = IO.Path.Combine(strPath, strNameString)
             If Not IO.Directory.Exists(strPath) Then
-                CreateFolderNode(strPath, 2)
+                CreateFolderNode(strPath, ENodeTypes.EPatient)
             End If
 
             ' Update the browser pane to show this new patient folder
@@ -627,7 +627,7 @@ Partial Public Class Browser
 
             strPath = IO.Path.Combine(strPath, GetSessionNameString())
             If Not IO.Directory.Exists(strPath) Then
-                CreateFolderNode(strPath, 3)
+                CreateFolderNode(strPath, ENodeTypes.ESession)
             End If
 
             If Not strVST Is Nothing Then
@@ -665,8 +665,8 @@ Partial Public Class Browser
                 If IO.File.Exists(VALNEBEXExportFile) Then
 
                     ' Copy the VST file
-                    strVST = IO.Path.Combine(strPath, strFirst & " " & strLast & ExtensionsList(6))
-                    strC3DiniFile = IO.Path.Combine(strPath, strFirst & " " & strLast & ExtensionsList(7))
+                    strVST = IO.Path.Combine(strPath, strFirst & " " & strLast & ExtensionsList(EFileExtensions.VSK))
+                    strC3DiniFile = IO.Path.Combine(strPath, strFirst & " " & strLast & ExtensionsList(EFileExtensions.MP))
 
                     ' Files that already exist are never overwritten, so importing again keeps the
                     ' earlier template and measurements.

@@ -324,7 +324,7 @@ Partial Public Class Browser
     Sub CreateNewDatabase()
         Dim newDBDlg As New NewDatabaseDlg()
         If newDBDlg.ShowDialog() = DialogResult.OK Then
-            CreateNode(AsmActiveNode.MyID, StereoTypeStrings(0), newDBDlg.DatabaseNameTextBox.Text, False)
+            CreateNode(AsmActiveNode.MyID, StereoTypeStrings(ENodeTypes.EEclipseDatabase), newDBDlg.DatabaseNameTextBox.Text, False)
         End If
     End Sub
 

@@ -276,7 +276,7 @@ Partial Public Class Browser
                     Directory.CreateDirectory(Name)
 
                     ' create db file
-                    Dim filename = Path.Combine(Name, Path.GetFileName(Name) + ExtensionsList(9))
+                    Dim filename = Path.Combine(Name, Path.GetFileName(Name) + ExtensionsList(EFileExtensions.ENF))
                     Dim sw As StreamWriter = File.CreateText(filename)
                     sw.Close()
 
@@ -319,7 +319,7 @@ Partial Public Class Browser
             Case ENodeTypes.ETrial
 
                 'create file
-                Dim NewPath As String = AsmCurrentFolder & Path.DirectorySeparatorChar & Name & "." & NodeTypes(5).GetDefaultTypeString & ExtensionsList(9)
+                Dim NewPath As String = AsmCurrentFolder & Path.DirectorySeparatorChar & Name & "." & NodeTypes(ENodeTypes.ETrial).GetDefaultTypeString & ExtensionsList(EFileExtensions.ENF)
                 Dim fs As StreamWriter = System.IO.File.CreateText(NewPath)
                 fs.Close()
 
@@ -379,9 +379,9 @@ Partial Public Class Browser
     ''' against ENF paths. Both comparisons are exact and case-sensitive.
     ''' </summary>
     Public Function GetNodeIDFromPath(ByVal FullPath As String) As Integer
-        ' The extension is lowered before comparing, so ExtensionsList(9) has to be lowercase to
-        ' match.
-        If Path.GetExtension(FullPath).ToLower <> ExtensionsList(9) Then
+        ' The extension is lowered before comparing, so the ENF entry of ExtensionsList has to be
+        ' lowercase to match.
+        If Path.GetExtension(FullPath).ToLower <> ExtensionsList(EFileExtensions.ENF) Then
             For Each lve As ListViewEntry In AsmCurrentNodes
                 If lve.GetPath(-1, False) = FullPath Then
                     Return lve.MyID

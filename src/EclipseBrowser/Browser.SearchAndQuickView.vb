@@ -339,10 +339,9 @@ Partial Public Class Browser
                         For Each lvitem As ListViewItem In NodeListView.Items
                             Dim lve As ListViewEntry = CType(lvitem.Tag, ListViewEntry)
                             If lve.Name = Item.Name Then
-                                ' ExtensionsList(2) is the extension used here for C3D files, so
-                                ' the C3D file is opened when one exists.
+                                ' The C3D file is opened when one exists.
                                 If Item.C3DExists Then
-                                    RaiseEvent EditFile(lve.GetStereoType, lve.MyID, Item.FilePath & ExtensionsList(2))
+                                    RaiseEvent EditFile(lve.GetStereoType, lve.MyID, Item.FilePath & ExtensionsList(EFileExtensions.C3D))
                                 Else
                                     RaiseEvent EditFile(lve.GetStereoType, lve.MyID, lve.GetPath(-1, False))
                                 End If
@@ -423,7 +422,7 @@ Partial Public Class Browser
                 End If
             Next
         Else
-            For Each f As FastDirectorySearch.FileData In FastDirectorySearch.FastDirectoryEnumerator.EnumerateFiles(AsmCurrentFolder, "*" & ExtensionsList(2))
+            For Each f As FastDirectorySearch.FileData In FastDirectorySearch.FastDirectoryEnumerator.EnumerateFiles(AsmCurrentFolder, "*" & ExtensionsList(EFileExtensions.C3D))
                 TrialList.Add(New C3DFile(f.Path))
             Next
         End If

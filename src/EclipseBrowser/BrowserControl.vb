@@ -569,8 +569,8 @@ Partial Public Class Browser
 
                             ' GetExtension includes the leading dot, so the ExtensionsList entries
                             ' compared here must include it too.
-                            If IO.Path.GetExtension(MyStr) = ExtensionsList(2) OrElse
-                               IO.Path.GetExtension(MyStr) = ExtensionsList(9) Then
+                            If IO.Path.GetExtension(MyStr) = ExtensionsList(EFileExtensions.C3D) OrElse
+                               IO.Path.GetExtension(MyStr) = ExtensionsList(EFileExtensions.ENF) Then
                                 ' create a new listviewentry for this file and add it to the listview
 
                                 Dim MyCreatedNodeEntry As ListViewEntryModule.ListViewEntry = AddFileEntry(MyStr, Nothing)
