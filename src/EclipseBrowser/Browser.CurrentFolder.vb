@@ -84,15 +84,15 @@ Partial Public Class Browser
             ' the root of a Drive Entry.  Start the treeview @ the drive leve.
             FolderTreeView.BeginUpdate()
             nodes.Clear()
-            For Each dive As System.IO.DriveInfo In My.Computer.FileSystem.Drives
+            For Each drive As System.IO.DriveInfo In My.Computer.FileSystem.Drives
 
                 ' SKIP cd/dvd drives that do not have a disk inserted
-                If Not System.IO.Directory.Exists(dive.RootDirectory.FullName) Then
+                If Not System.IO.Directory.Exists(drive.RootDirectory.FullName) Then
                     Continue For
                 End If
 
                 Dim shell_fi As New SHFILEINFO
-                SHGetFileInfo(dive.Name, 0, shell_fi, Marshal.SizeOf(shell_fi), SHGFI_ICON Or SHGFI_SMALLICON)
+                SHGetFileInfo(drive.Name, 0, shell_fi, Marshal.SizeOf(shell_fi), SHGFI_ICON Or SHGFI_SMALLICON)
 
                 ' Icons are keyed by their handle text, so each one is added to the image list
                 ' only once.
@@ -100,13 +100,13 @@ Partial Public Class Browser
                     NodeSymbols.Images.Add(shell_fi.hIcon.ToString, Icon.FromHandle(shell_fi.hIcon).ToBitmap)
                 End If
 
-                Dim tn As TreeNode = New System.Windows.Forms.TreeNode(dive.Name)
+                Dim tn As TreeNode = New System.Windows.Forms.TreeNode(drive.Name)
 
                 tn.ImageKey = shell_fi.hIcon.ToString
                 tn.SelectedImageKey = tn.ImageKey
 
                 Try
-                    lve = New FolderEntry(dive.RootDirectory.Name, False, Nothing)
+                    lve = New FolderEntry(drive.RootDirectory.Name, False, Nothing)
                 Catch ex As Exception
                     Continue For
                 End Try
@@ -116,18 +116,18 @@ Partial Public Class Browser
                 Try
                     ' Only the drive holding the current folder is added expanded and filled in.
                     ' Other drives get a placeholder child at most.
-                    If System.IO.Path.GetPathRoot(AsmCurrentFolder) = dive.RootDirectory.Name Then
+                    If System.IO.Path.GetPathRoot(AsmCurrentFolder) = drive.RootDirectory.Name Then
 
                         nodes.Add(tn)
                         UpdateTreeNode(lve, tn.Nodes)
                         tn.Expand()
                         Continue For
 
-                    ElseIf System.IO.Directory.Exists(dive.RootDirectory.Name) Then
+                    ElseIf System.IO.Directory.Exists(drive.RootDirectory.Name) Then
 
                         ' Only add current folders that have sub-directories, to make
                         ' the drop down found golbally dropdown a little shorter.
-                        Dim nDirs As Integer = Linq.Enumerable.Count(System.IO.Directory.GetDirectories(dive.RootDirectory.Name))
+                        Dim nDirs As Integer = Linq.Enumerable.Count(System.IO.Directory.GetDirectories(drive.RootDirectory.Name))
 
                         If nDirs > 0 Then
                             ' An empty child makes the drive show an expander without enumerating
@@ -160,24 +160,24 @@ Partial Public Class Browser
 
             ' Remove any TreeNodes in the list that are not in astrSubDirs info
             For kk As Integer = nodes.Count - 1 To 0 Step -1
-                Dim pp As ListViewEntry = TryCast(nodes(kk).Tag, ListViewEntry)
+                Dim entry As ListViewEntry = TryCast(nodes(kk).Tag, ListViewEntry)
                 ' Nodes without a ListViewEntry tag are the empty placeholder children added to
                 ' make a node expandable. They are dropped here and replaced by real entries.
-                If pp Is Nothing Then
+                If entry Is Nothing Then
                     ' remove the entry
                     nodes.RemoveAt(kk)
                 Else
                     ' Remove FolderEntry 
-                    Dim n0 As Integer = Array.IndexOf(astrSubDirs, pp.GetPath(-1, False))
-                    If n0 < 0 Then
+                    Dim subDirIndex As Integer = Array.IndexOf(astrSubDirs, entry.GetPath(-1, False))
+                    If subDirIndex < 0 Then
                         nodes.RemoveAt(kk) ' remove FolderEntry from the nodes list because its not in the list of subfolders
                     Else
 
-                        If IsInFolder(AsmCurrentFolder, astrSubDirs(n0)) Then
+                        If IsInFolder(AsmCurrentFolder, astrSubDirs(subDirIndex)) Then
                             ' Keep track of the new Currently Selected FolderEntry
                             tnBranch = nodes(kk)
 
-                            If AsmCurrentFolder = astrSubDirs(n0) Then
+                            If AsmCurrentFolder = astrSubDirs(subDirIndex) Then
                                 ' keep track of node that needs to be selected when update the treeview is finished
                                 tnSelectAfterUpdate = nodes(kk)
                             End If
@@ -185,7 +185,7 @@ Partial Public Class Browser
 
                         ' Matched subfolders are blanked so the add loop below only creates nodes
                         ' for folders that have no node yet. Empty entries are skipped there.
-                        astrSubDirs(n0) = ""
+                        astrSubDirs(subDirIndex) = ""
                     End If
                 End If
             Next
@@ -268,9 +268,9 @@ Partial Public Class Browser
 
         For Each lve As ListViewEntry In AsmCurrentNodes
             If lve.GetNodeType() = ENodeTypes.EEclipseDatabase Then
-                For Each pp As Preferences.EclipseDatabase In Preferences.RegisteredEclipseDatabases
-                    If pp.ENFPath = lve.GetENFPath() Then
-                        Return pp
+                For Each database As Preferences.EclipseDatabase In Preferences.RegisteredEclipseDatabases
+                    If database.ENFPath = lve.GetENFPath() Then
+                        Return database
                     End If
                 Next
             End If
@@ -431,11 +431,11 @@ Partial Public Class Browser
             ' in the new listing passes its mark to the fresh entry. The entries left over come
             ' from other folders.
             For knMarked As Integer = lstMarkedNodes.Count - 1 To 0 Step -1
-                Dim iln As ListViewEntry = lstMarkedNodes(knMarked)
-                Dim luln As ListViewEntry = AsmCurrentNodes.Find(Function(x) x.CompareTo(iln) = 0)
-                If luln IsNot Nothing Then
+                Dim markedNode As ListViewEntry = lstMarkedNodes(knMarked)
+                Dim listedNode As ListViewEntry = AsmCurrentNodes.Find(Function(x) x.CompareTo(markedNode) = 0)
+                If listedNode IsNot Nothing Then
                     lstMarkedNodes.RemoveAt(knMarked)
-                    luln.MyIsMarked = True
+                    listedNode.MyIsMarked = True
                 End If
             Next
 
@@ -632,53 +632,53 @@ Partial Public Class Browser
 
             If Not strVST Is Nothing Then
 
-                Dim VALNEBEXExportFile As String
-                Dim strC3DiniFile As String
+                Dim strVSTTemplate As String
+                Dim strMPFile As String
                 ' Find the VST file, and copy it to the session direct
                 ' Get path to "%PublicDocuments%\
-                VALNEBEXExportFile = GetPublicDocumentsFolder(False)
+                strVSTTemplate = GetPublicDocumentsFolder(False)
 
                 ' Now append the information to get the generic directory
-                VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, "Nexus2.x")
-                VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, "ModelTemplates")
-                VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, strVST & ".VST")
+                strVSTTemplate = IO.Path.Combine(strVSTTemplate, "Nexus2.x")
+                strVSTTemplate = IO.Path.Combine(strVSTTemplate, "ModelTemplates")
+                strVSTTemplate = IO.Path.Combine(strVSTTemplate, strVST & ".VST")
 
                 'First try to find the VST file inside the %PublicDocuments%
-                If Not IO.File.Exists(VALNEBEXExportFile) Then
-                    VALNEBEXExportFile = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData)
+                If Not IO.File.Exists(strVSTTemplate) Then
+                    strVSTTemplate = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData)
 
-                    VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, "Valnebex")
-                    VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, "Nexus")
-                    VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, "ModelTemplates")
-                    VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, strVST & ".VST")
+                    strVSTTemplate = IO.Path.Combine(strVSTTemplate, "Valnebex")
+                    strVSTTemplate = IO.Path.Combine(strVSTTemplate, "Nexus")
+                    strVSTTemplate = IO.Path.Combine(strVSTTemplate, "ModelTemplates")
+                    strVSTTemplate = IO.Path.Combine(strVSTTemplate, strVST & ".VST")
                     'Otherwise fall back to the Program Files folder
-                    If Not IO.File.Exists(VALNEBEXExportFile) Then
-                        VALNEBEXExportFile = My.Computer.FileSystem.SpecialDirectories.ProgramFiles
-                        VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, "Valnebex")
-                        VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, "Nexus")
-                        VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, "ModelTemplates")
-                        VALNEBEXExportFile = IO.Path.Combine(VALNEBEXExportFile, strVST & ".VST")
+                    If Not IO.File.Exists(strVSTTemplate) Then
+                        strVSTTemplate = My.Computer.FileSystem.SpecialDirectories.ProgramFiles
+                        strVSTTemplate = IO.Path.Combine(strVSTTemplate, "Valnebex")
+                        strVSTTemplate = IO.Path.Combine(strVSTTemplate, "Nexus")
+                        strVSTTemplate = IO.Path.Combine(strVSTTemplate, "ModelTemplates")
+                        strVSTTemplate = IO.Path.Combine(strVSTTemplate, strVST & ".VST")
                     End If
                 End If
 
                 ' We have found the VST file, now copy it to the target location
-                If IO.File.Exists(VALNEBEXExportFile) Then
+                If IO.File.Exists(strVSTTemplate) Then
 
                     ' Copy the VST file
                     strVST = IO.Path.Combine(strPath, strFirst & " " & strLast & ExtensionsList(EFileExtensions.VSK))
-                    strC3DiniFile = IO.Path.Combine(strPath, strFirst & " " & strLast & ExtensionsList(EFileExtensions.MP))
+                    strMPFile = IO.Path.Combine(strPath, strFirst & " " & strLast & ExtensionsList(EFileExtensions.MP))
 
                     ' Files that already exist are never overwritten, so importing again keeps the
                     ' earlier template and measurements.
                     If Not IO.File.Exists(strVST) Then
-                        IO.File.Copy(VALNEBEXExportFile, strVST, True)
+                        IO.File.Copy(strVSTTemplate, strVST, True)
                     End If
 
                     ' Inject the latest test's subject measurements into the text file
-                    If Not IO.File.Exists(strC3DiniFile) Then
+                    If Not IO.File.Exists(strMPFile) Then
                         Dim fs As IO.StreamWriter = Nothing
                         Try
-                            fs = IO.File.CreateText(strC3DiniFile)
+                            fs = IO.File.CreateText(strMPFile)
                             ' Each measurement is written as one Name=Value line.
                             For Each meas As SubjectMeasurement In subjectMeasurements
                                 fs.WriteLine(meas.Name & "=" & meas.ValueGeneral())

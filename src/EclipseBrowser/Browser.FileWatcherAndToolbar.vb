@@ -200,10 +200,10 @@ Partial Public Class Browser
     End Sub
 
     Private Sub C3DWatcher_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles C3DWatcher.Changed
-        Dim filnam As String = Path.GetFileNameWithoutExtension(e.FullPath)
+        Dim trialName As String = Path.GetFileNameWithoutExtension(e.FullPath)
         ' Trials are matched by file name without extension, and every match is updated.
         For Each nod As ListViewEntry In AsmCurrentNodes
-            If nod.GetNodeType() = ENodeTypes.ETrial AndAlso nod.Name = filnam Then
+            If nod.GetNodeType() = ENodeTypes.ETrial AndAlso nod.Name = trialName Then
                 nod.MyModifiedTime = System.IO.File.GetLastWriteTime(e.FullPath)
                 RefreshListViewEntry(nod)
             End If
@@ -295,15 +295,15 @@ Partial Public Class Browser
     ''' </summary>
     Private Sub SelectEclipseMenuHandler(sender As ContextMenuStrip, e As ToolStripItemClickedEventArgs)
         sender.Close()
-        Dim dbPath As EclipseDatabase = DirectCast(e.ClickedItem.Tag, EclipseDatabase)
-        If dbPath IsNot Nothing Then
+        Dim database As EclipseDatabase = DirectCast(e.ClickedItem.Tag, EclipseDatabase)
+        If database IsNot Nothing Then
             ' A database is opened only if its ENF file exists.
-            If Not System.IO.File.Exists(dbPath.ENFPath) Then
+            If Not System.IO.File.Exists(database.ENFPath) Then
                 MsgBox("Path not found. Please select another.")
                 Exit Sub
             End If
 
-            SetCurrentFolder(dbPath.Folder, True, False)
+            SetCurrentFolder(database.Folder, True, False)
         Else
             Select Case e.ClickedItem.Text
                 Case "Manage Databases..."
@@ -332,13 +332,13 @@ Partial Public Class Browser
         SelectEclipseMenu = New ContextMenuStrip()
         SelectEclipseMenu.Font = Me.Font
 
-        For Each dbPath As EclipseDatabase In RegisteredEclipseDatabases
+        For Each database As EclipseDatabase In RegisteredEclipseDatabases
             Try
-                Dim ActionMenuItem As ToolStripMenuItem = New ToolStripMenuItem(dbPath.ToString())
-                ActionMenuItem.Tag = dbPath
+                Dim ActionMenuItem As ToolStripMenuItem = New ToolStripMenuItem(database.ToString())
+                ActionMenuItem.Tag = database
                 ' The check mark goes only on the first registered database, and only when the
                 ' current folder lies under it.
-                If RegisteredEclipseDatabases.IndexOf(dbPath) = 0 AndAlso IsInFolder(AsmCurrentFolder, dbPath.Folder) Then
+                If RegisteredEclipseDatabases.IndexOf(database) = 0 AndAlso IsInFolder(AsmCurrentFolder, database.Folder) Then
                     ActionMenuItem.Checked = True
                 End If
                 SelectEclipseMenu.Items.Add(ActionMenuItem)
@@ -404,11 +404,11 @@ Partial Public Class Browser
         ActionMenuItem = SelectEclipseMenu.Items.Add("Manage Databases...")
         ActionMenuItem = SelectEclipseMenu.Items.Add("About...")
         SelectEclipseMenu.Items.Add(New ToolStripSeparator())
-        For Each dbPath As EclipseDatabase In RegisteredEclipseDatabases
+        For Each database As EclipseDatabase In RegisteredEclipseDatabases
             Try
-                Dim subActionMenuItem As ToolStripMenuItem = New ToolStripMenuItem(dbPath.ToString())
-                subActionMenuItem.Tag = dbPath
-                If RegisteredEclipseDatabases.IndexOf(dbPath) = 0 AndAlso IsInFolder(AsmCurrentFolder, dbPath.Folder) Then
+                Dim subActionMenuItem As ToolStripMenuItem = New ToolStripMenuItem(database.ToString())
+                subActionMenuItem.Tag = database
+                If RegisteredEclipseDatabases.IndexOf(database) = 0 AndAlso IsInFolder(AsmCurrentFolder, database.Folder) Then
                     subActionMenuItem.Checked = True
                 End If
                 SelectEclipseMenu.Items.Add(subActionMenuItem)

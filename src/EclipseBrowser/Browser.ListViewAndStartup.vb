@@ -239,15 +239,15 @@ Partial Public Class Browser
       If System.IO.File.Exists(XMLFilePath) Then
         AsmFusionXMLFilePath = XMLFilePath
         Try
-          Dim picDoc As XDocument = XDocument.Load(XMLFilePath)
+          Dim fusionDoc As XDocument = XDocument.Load(XMLFilePath)
 
-          Dim w3 As XNamespace = XNamespace.Get("")
-          Dim personalData As XName = w3.GetName("personaldata")
-          Dim imdbPath As XName = w3.GetName("databasepath")
+          Dim noNamespace As XNamespace = XNamespace.Get("")
+          Dim personalData As XName = noNamespace.GetName("personaldata")
+          Dim databasePath As XName = noNamespace.GetName("databasepath")
           ' The Value of an empty element sequence is Nothing, so a missing personaldata or
           ' databasepath element skips this block.
-          If (picDoc.Descendants(personalData).Descendants(imdbPath).Value) IsNot Nothing Then
-            Dim fusionPath As String = (picDoc.Descendants(personalData).Descendants(imdbPath).Value)
+          If (fusionDoc.Descendants(personalData).Descendants(databasePath).Value) IsNot Nothing Then
+            Dim fusionPath As String = (fusionDoc.Descendants(personalData).Descendants(databasePath).Value)
             If IO.Directory.Exists(fusionPath) Then
               SetCurrentFolder(fusionPath, True)
               AsmFoundFusionDatabase = True

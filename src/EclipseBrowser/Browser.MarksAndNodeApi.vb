@@ -419,8 +419,8 @@ Partial Public Class Browser
 
     Public Function GetDisplayName(ByVal Stereotype As String) As String
         'return string
-        Dim TYPE As Integer = Array.IndexOf(StereoTypeStrings, Stereotype)
-        If TYPE >= 0 Then Return NodeTypes(TYPE).GetDefaultTypeString
+        Dim typeIndex As Integer = Array.IndexOf(StereoTypeStrings, Stereotype)
+        If typeIndex >= 0 Then Return NodeTypes(typeIndex).GetDefaultTypeString
         Return ""
     End Function
 
@@ -570,16 +570,16 @@ Partial Public Class Browser
     Public Function GetNextName(ByVal Stereotype As String) As String
 
         'find last entry of type 'Stereotype'
-        Dim lastModified As ListViewEntry = Nothing
+        Dim lastCreated As ListViewEntry = Nothing
         For Each lve As ListViewEntry In AsmCurrentNodes
             If lve.GetStereoType = Stereotype Then
-                If lastModified Is Nothing OrElse lastModified.MyCreatedTime < lve.MyCreatedTime Then
-                    lastModified = lve
+                If lastCreated Is Nothing OrElse lastCreated.MyCreatedTime < lve.MyCreatedTime Then
+                    lastCreated = lve
                 End If
             End If
         Next
 
-        If lastModified Is Nothing Then
+        If lastCreated Is Nothing Then
             'no entries of 'Stereotype' found, either find a SESSION entry for a TRIAL and name it SESSION01, or return nothing
             For Each lve As ListViewEntry In AsmCurrentNodes
                 ' With no node of the stereotype, a TRIAL is named after the first SESSION node
@@ -590,7 +590,7 @@ Partial Public Class Browser
             Next
             Return String.Empty
         Else
-            Dim OldName As String = lastModified.Name
+            Dim OldName As String = lastCreated.Name
             Dim InsertPos As Integer = OldName.Length - 1
             Dim NumDigits As Integer = 0
             While InsertPos >= 0 AndAlso Char.IsNumber(OldName(InsertPos))
@@ -615,11 +615,11 @@ Partial Public Class Browser
     Public Function GetDiscreteDataAttribute(ByVal DataType As String, ByVal Variable As String, ByVal Attribute As String) As Object
         ' Uses the same parallel index as GetDisplayName. Only the "TYPE" variable is answered;
         ' anything else gives Nothing.
-        Dim Stereotype As Integer = Array.IndexOf(StereoTypeStrings, DataType)
-        If Stereotype >= 0 Then
+        Dim typeIndex As Integer = Array.IndexOf(StereoTypeStrings, DataType)
+        If typeIndex >= 0 Then
             Select Case Variable
                 Case "TYPE"
-                    Return NodeTypes(Stereotype).GetDefaultTypeString
+                    Return NodeTypes(typeIndex).GetDefaultTypeString
             End Select
         End If
         Return Nothing
@@ -644,11 +644,11 @@ Partial Public Class Browser
                 End If
 NextLevel:
                 'if prefix length as data type, try it
-                Dim TYPE As String = lve.GetStereoType
+                Dim stereoType As String = lve.GetStereoType
                 ' Applies when DataType begins with this node's stereotype and is longer. For
                 ' example, on a "SESSION" node a DataType of "SESSION_INFO" is looked up in
                 ' that section.
-                If DataType.Length > TYPE.Length AndAlso DataType.Substring(0, TYPE.Length) = TYPE Then
+                If DataType.Length > stereoType.Length AndAlso DataType.Substring(0, stereoType.Length) = stereoType Then
                     var = lve.GetENFEntry(DataType, Variable)
                     If Not var Is Nothing AndAlso var <> "" Then Return var
                 End If

@@ -102,8 +102,8 @@ Partial Public Class Browser
 
             ' Names are compared exactly against the second column, so names differing only in
             ' case are not caught here.
-            For Each temp As ListViewItem In NodeListView.Items()
-                If temp.SubItems(1).Text = e.Label Then
+            For Each otherItem As ListViewItem In NodeListView.Items()
+                If otherItem.SubItems(1).Text = e.Label Then
                     MsgBox("Name already in use!")
                     lvi.BeginEdit()
                     Return
@@ -182,19 +182,19 @@ Partial Public Class Browser
         'Enable/Disable menu items as required
         Dim selCount As Integer = NodeListView.SelectedItems.Count
         Dim nodeType As String = lvex.GetNodeTypeString
-        For Each dd As Object In ShortcutMenu.Items
+        For Each menuEntry As Object In ShortcutMenu.Items
             ' Only tagged menu items are relabelled. The Tag indexes MenuStrings, and an "s" is
             ' appended to the node type when several items are selected.
-            If dd.GetType Is GetType(ToolStripMenuItem) And dd.Tag IsNot Nothing Then
-                Dim ddf As ToolStripMenuItem = dd
+            If menuEntry.GetType Is GetType(ToolStripMenuItem) And menuEntry.Tag IsNot Nothing Then
+                Dim menuItem As ToolStripMenuItem = menuEntry
                 If selCount > 1 Then
-                    ddf.Text = MenuStrings(ddf.Tag) & nodeType & "s"
+                    menuItem.Text = MenuStrings(menuItem.Tag) & nodeType & "s"
                 Else
-                    ddf.Text = MenuStrings(ddf.Tag) & nodeType
+                    menuItem.Text = MenuStrings(menuItem.Tag) & nodeType
                 End If
 
                 ' Mark is shown checked if any selected item is marked.
-                If ddf.Tag = EShortcutMenuTypes.EMenuMark Then
+                If menuItem.Tag = EShortcutMenuTypes.EMenuMark Then
                     Dim MarkedExists As Boolean = False
                     For Each lvitem As ListViewItem In NodeListView.SelectedItems
                         Dim lve As ListViewEntry = lvitem.Tag
@@ -202,7 +202,7 @@ Partial Public Class Browser
                             MarkedExists = True
                         End If
                     Next
-                    ddf.Checked = MarkedExists
+                    menuItem.Checked = MarkedExists
                 End If
             End If
         Next
@@ -223,9 +223,9 @@ Partial Public Class Browser
         For k As Integer = 0 To Preferences.C3DVersionStrings.Length - 1
             If IO.File.Exists(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Path), System.IO.Path.GetFileNameWithoutExtension(Path) _
             & "." & (k + 1).ToString & ExtensionsList(EFileExtensions.C3D))) Then
-                Dim mi2 = MIRestoreC3D.DropDownItems.Add(Preferences.C3DVersionStrings(k))
-                mi2.Tag = k + 1
-                AddHandler mi2.Click, AddressOf HandleRestoreC3D
+                Dim mi = MIRestoreC3D.DropDownItems.Add(Preferences.C3DVersionStrings(k))
+                mi.Tag = k + 1
+                AddHandler mi.Click, AddressOf HandleRestoreC3D
             End If
         Next
 
@@ -309,8 +309,8 @@ Partial Public Class Browser
             ' Layout assumed: the report's ENF file sits in the session folder, whose parent is
             ' the subject folder.
             Dim sessionFolder As String = IO.Path.GetDirectoryName(selItem.GetENFPath)
-            Dim subFolder As String = IO.Path.GetDirectoryName(sessionFolder)
-            Dim folder As String = IO.Path.GetFileName(subFolder)
+            Dim subjectFolder As String = IO.Path.GetDirectoryName(sessionFolder)
+            Dim folder As String = IO.Path.GetFileName(subjectFolder)
 
             Dim year As Integer = 0
             Dim month As Integer = 0
@@ -336,7 +336,7 @@ Partial Public Class Browser
             End Try
             Dim sessionDate As DateTime
             If (day = 0 OrElse month = 0 OrElse year = 0) Then
-                sessionDate = IO.Directory.GetCreationTime(subFolder)
+                sessionDate = IO.Directory.GetCreationTime(subjectFolder)
             Else
                 ' Parts that parse but are out of range, such as month 13, throw here and end in
                 ' "Export failed!".
@@ -357,24 +357,24 @@ Partial Public Class Browser
                 ' Scans the raw data file for ".avi" or ".AVI" and walks backwards to the previous
                 ' NUL, backslash or invalid file-name character. Only the bare file name is kept,
                 ' so "...\walk01.avi" yields "walk01.avi".
-                For file As Integer = 0 To bytes.Length - 4
-                    Dim ext As String = Chr(bytes(file)) & Chr(bytes(file + 1)) & Chr(bytes(file + 2)) & Chr(bytes(file + 3))
-                    If ext = ".avi" OrElse ext = ".AVI" Then
-                        Dim nameIdx As Integer = file - 1
+                For pos As Integer = 0 To bytes.Length - 4
+                    Dim videoName As String = Chr(bytes(pos)) & Chr(bytes(pos + 1)) & Chr(bytes(pos + 2)) & Chr(bytes(pos + 3))
+                    If videoName = ".avi" OrElse videoName = ".AVI" Then
+                        Dim nameIdx As Integer = pos - 1
                         While (nameIdx >= 0) AndAlso (bytes(nameIdx) <> 0) AndAlso (Chr(bytes(nameIdx)) <> "\") AndAlso Array.IndexOf(invalidFileChars, Chr(bytes(nameIdx))) < 0
-                            ext = Chr(bytes(nameIdx)) + ext
+                            videoName = Chr(bytes(nameIdx)) + videoName
                             nameIdx = nameIdx - 1
                             ' Continue For leaves the While and skips to the next byte without
                             ' adding the name. Candidates with more than 250 characters before
                             ' ".avi" are therefore dropped.
-                            If ((file - nameIdx) > 250) Then
+                            If ((pos - nameIdx) > 250) Then
                                 Continue For
                             End If
                         End While
                         ' The same video can be named many times in the file. Each name is copied
                         ' only once.
-                        If avifiles.IndexOf(ext) < 0 Then
-                            avifiles.Add(ext)
+                        If avifiles.IndexOf(videoName) < 0 Then
+                            avifiles.Add(videoName)
                         End If
                     End If
                 Next
@@ -383,8 +383,8 @@ Partial Public Class Browser
                     ' Videos are looked up in the subject folder and copied, overwriting, into the
                     ' session folder handed to the exporter. Names without a file there are
                     ' skipped.
-                    If IO.File.Exists(IO.Path.Combine(subFolder, fileName)) Then
-                        IO.File.Copy(IO.Path.Combine(subFolder, fileName), IO.Path.Combine(sessionFolder, fileName), True)
+                    If IO.File.Exists(IO.Path.Combine(subjectFolder, fileName)) Then
+                        IO.File.Copy(IO.Path.Combine(subjectFolder, fileName), IO.Path.Combine(sessionFolder, fileName), True)
                     End If
                 Next
 
@@ -394,7 +394,7 @@ Partial Public Class Browser
             For Each fileName As String In SubjectMeasurementsModule.ExtraFilesToCopy
                 ' Entries may be absolute paths or names relative to the subject folder.
                 If Not IO.File.Exists(fileName) Then
-                    fileName = IO.Path.Combine(subFolder, fileName)
+                    fileName = IO.Path.Combine(subjectFolder, fileName)
                 End If
                 If IO.File.Exists(fileName) Then
                     IO.File.Copy(fileName, IO.Path.Combine(sessionFolder, IO.Path.GetFileName(fileName)), True)

@@ -8,11 +8,11 @@ Partial Public Class Browser
 #End Region
 
     Private Sub QV_SW_NewScheme(ByVal sender As Object, ByVal e As SchemeWidget.NewSchemeEventArgs) Handles QV_SW.NewScheme
-        Dim All3C3Ds As List(Of GraphXML.QuickViewItem)
+        Dim QuickViewItems As List(Of GraphXML.QuickViewItem)
 
-        Dim PrefixItems2 As IEnumerable(Of System.Xml.Linq.XElement)
-        Dim TempArray1 As String()
-        Dim TempArray2 As String()
+        Dim TimeSeriesGroups As IEnumerable(Of System.Xml.Linq.XElement)
+        Dim Prefixes As String()
+        Dim TokenPrefixes As String()
 
         ' set current quick view scheme to new scheme
         AsmCurrentQuickViewScheme = AsmQuickViewSchemes.GetScheme(QV_SW.SelectedItem)
@@ -21,20 +21,20 @@ Partial Public Class Browser
 
         AsmCurrentQuickViewScheme.Load()
         AsmCurrentQuickViewScheme.GenerateVariablesFromXMLFile()
-        All3C3Ds = New List(Of GraphXML.QuickViewItem)
+        QuickViewItems = New List(Of GraphXML.QuickViewItem)
 
         ' get the groups XElements that have the type set to timeseries
-        PrefixItems2 = SearchableItemsXML.<Group>. _
+        TimeSeriesGroups = SearchableItemsXML.<Group>. _
         Where(Function(p As System.Xml.Linq.XElement) p.@TYPE = "TimeSeries"). _
         Select(Function(p As System.Xml.Linq.XElement) p)
 
         ' for each of the groups
-        For Each MyGroup As System.Xml.Linq.XElement In PrefixItems2
+        For Each MyGroup As System.Xml.Linq.XElement In TimeSeriesGroups
             ' split the prefix name into the prefixes without the tokens (i.e. "N1P/C1P")
-            TempArray1 = MyGroup.@PREFIX.Split(New Char() {"/"c})
+            Prefixes = MyGroup.@PREFIX.Split(New Char() {"/"c})
 
             ' split the prefix token name into the prefixes token (i.e. "N100/C100")
-            TempArray2 = MyGroup.@TOKENPREFIX.Split(New Char() {"/"c})
+            TokenPrefixes = MyGroup.@TOKENPREFIX.Split(New Char() {"/"c})
 
             ' Choose all C3Ds used in the graph which are prefixed i.e. the ones which are marked prefixed = YES in the XML
             For Each MyC3D As System.Xml.Linq.XElement In MyGroup.Elements
@@ -45,22 +45,22 @@ Partial Public Class Browser
                     ' PREFIX and TOKENPREFIX. For example, PREFIX "N1P/C1P" and NAME "Knee" give
                     ' "N1PKnee" in red. Both attributes need at least two "/"-separated parts, or
                     ' index 1 is out of range.
-                    All3C3Ds.Add(New GraphXML.QuickViewItem With {.Name = TempArray1(0) & MyC3D.@NAME, _
-                                                                  .C3DToken = TempArray2(0) & MyC3D.@TOKEN, _
+                    QuickViewItems.Add(New GraphXML.QuickViewItem With {.Name = Prefixes(0) & MyC3D.@NAME, _
+                                                                  .C3DToken = TokenPrefixes(0) & MyC3D.@TOKEN, _
                                       .Component = CInt(MyC3D.@COMP), _
                                       .LineThickness = 1, _
                                       .Colour = System.Windows.Media.Colors.Red})
 
                     ' The second half of the pair is drawn in green.
-                    All3C3Ds.Add(New GraphXML.QuickViewItem With {.Name = TempArray1(1) & MyC3D.@NAME, _
-                                                                  .C3DToken = TempArray2(1) & MyC3D.@TOKEN, _
+                    QuickViewItems.Add(New GraphXML.QuickViewItem With {.Name = Prefixes(1) & MyC3D.@NAME, _
+                                                                  .C3DToken = TokenPrefixes(1) & MyC3D.@TOKEN, _
                                                                   .Component = CInt(MyC3D.@COMP), _
                                       .LineThickness = 1, _
                                       .Colour = System.Windows.Media.Colors.Green})
                 Else
 
                     ' A non-prefixed channel is used as named, drawn in blue.
-                    All3C3Ds.Add(New GraphXML.QuickViewItem With {.Name = MyC3D.@NAME, _
+                    QuickViewItems.Add(New GraphXML.QuickViewItem With {.Name = MyC3D.@NAME, _
                                                                   .C3DToken = MyC3D.@TOKEN, _
                                                                   .Component = CInt(MyC3D.@COMP), _
                                                                   .LineThickness = 1, _
@@ -71,7 +71,7 @@ Partial Public Class Browser
 
         If AsmCurrentQuickViewScheme IsNot Nothing Then
 
-            MyLayoutWnd.Initialize(AsmCurrentQuickViewScheme.GetXMLRoot, All3C3Ds)
+            MyLayoutWnd.Initialize(AsmCurrentQuickViewScheme.GetXMLRoot, QuickViewItems)
 
         End If
 
@@ -401,11 +401,11 @@ Partial Public Class Browser
             ' if we are at the top level of the path, then populate the dropdown menu with the eclipse drives
             If lve.GetNodeType = ENodeTypes.EEclipseDatabase Then
 
-                For Each MyPosDB As Preferences.EclipseDatabase In Preferences.RegisteredEclipseDatabases
+                For Each MyDB As Preferences.EclipseDatabase In Preferences.RegisteredEclipseDatabases
 
                     Try
-                        Dim MyToolStripItem As New ToolStripMenuItem(MyPosDB.ToString)
-                        MyToolStripItem.Tag = MyPosDB
+                        Dim MyToolStripItem As New ToolStripMenuItem(MyDB.ToString)
+                        MyToolStripItem.Tag = MyDB
                         MyToolStripItem.Image = NodeSymbols.Images.Item(CInt(ENodeTypes.EEclipseDatabase))
                         SelectEclipseMenu.Items.Add(MyToolStripItem)
 
@@ -560,12 +560,12 @@ Partial Public Class Browser
                     Dim MyFileEntry As EclipseItem = TryCast(MyObj, EclipseItem)
 
                     If MyFileEntry IsNot Nothing AndAlso MyFileEntry.NodeType = Globals.ENodeTypes.ETrial Then
-                        Dim AllC3Ds() As String
+                        Dim TrialFiles() As String
                         ' This finds every file sharing the trial's base name, whatever its
                         ' extension.
-                        AllC3Ds = IO.Directory.GetFiles(IO.Path.GetDirectoryName(MyFileEntry.FilePath), MyFileEntry.Name & ".*")
+                        TrialFiles = IO.Directory.GetFiles(IO.Path.GetDirectoryName(MyFileEntry.FilePath), MyFileEntry.Name & ".*")
 
-                        For Each MyStr As String In AllC3Ds
+                        For Each MyStr As String In TrialFiles
 
                             ' GetExtension includes the leading dot, so the ExtensionsList entries
                             ' compared here must include it too.
