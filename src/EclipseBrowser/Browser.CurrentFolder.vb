@@ -609,7 +609,7 @@ Partial Public Class Browser
                             Case Else
                                 uln.SetENFEntry(uln.GetStereoType() & "_INFO",
                                                    eRootInfo.Name.ToString(),
-                                                   eRootInfo.Value.ToString())
+                                                   eRootInfo.Value)
 
                         End Select
                     Next

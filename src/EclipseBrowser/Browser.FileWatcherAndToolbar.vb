@@ -400,9 +400,8 @@ Partial Public Class Browser
         SelectEclipseMenu = New ContextMenuStrip()
         SelectEclipseMenu.Font = Me.Font
 
-        Dim ActionMenuItem As ToolStripItem
-        ActionMenuItem = SelectEclipseMenu.Items.Add("Manage Databases...")
-        ActionMenuItem = SelectEclipseMenu.Items.Add("About...")
+        SelectEclipseMenu.Items.Add("Manage Databases...")
+        SelectEclipseMenu.Items.Add("About...")
         SelectEclipseMenu.Items.Add(New ToolStripSeparator())
         For Each database As EclipseDatabase In RegisteredEclipseDatabases
             Try

@@ -43,7 +43,6 @@ Partial Public Class Browser
 
     Dim entry As ListViewEntry
     ' Insert the original set
-    Dim nNodeTypes As Integer = Preferences.NodeTypes.Count
     For Each entry In AsmCurrentNodes
       If Not entry.DisplayInList Then Continue For
       If filter.Length > 0 Then

@@ -153,7 +153,6 @@ Partial Public Class Browser
 
 
     Private Sub MIDeleteNode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIDeleteNode.Click
-        Dim items As New ArrayList
         Dim MsgString As String = "WARNING! This will delete the following nodes:" & vbCr
         For Each item As ListViewItem In NodeListView.SelectedItems
             MsgString &= DirectCast(item.Tag, ListViewEntry).GetNodeTypeString & ": " & DirectCast(item.Tag, ListViewEntry).Name & vbCr

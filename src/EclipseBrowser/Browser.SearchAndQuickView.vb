@@ -242,8 +242,7 @@ Partial Public Class Browser
 
     Public Sub SearchFinished()
         If Me.InvokeRequired Then
-            Dim t1 As New SearchFinishedDelegate(AddressOf SearchFinished)
-            Me.Invoke(t1)
+            Me.Invoke(New SearchFinishedDelegate(AddressOf SearchFinished))
         Else
             StartSearchBtn.Visible = True
             CancelBtn.Visible = False
@@ -253,8 +252,7 @@ Partial Public Class Browser
 
     Public Sub ShowProgress()
         If Me.InvokeRequired Then
-            Dim t1 As New ShowProgressDelegate(AddressOf ShowProgress)
-            Me.Invoke(t1)
+            Me.Invoke(New ShowProgressDelegate(AddressOf ShowProgress))
         Else
             SearchProgress.Maximum = AsmSearchItemTotal
             SearchProgress.Value = AsmSearchedItemCount
@@ -263,15 +261,13 @@ Partial Public Class Browser
 
     Public Sub ShowFolder(ByVal folderName As String, ByVal type As Integer)
         If Me.InvokeRequired Then
-            Dim t1 As New ShowFolderDelegate(AddressOf ShowFolder)
-            Me.Invoke(t1, folderName, type)
+            Me.Invoke(New ShowFolderDelegate(AddressOf ShowFolder), folderName, type)
         End If
     End Sub
 
     Friend Sub AddResult(ByRef item As EclipseItem)
         If Me.InvokeRequired Then
-            Dim t1 As New AddResultDelegate(AddressOf AddResult)
-            Me.Invoke(t1, item)
+            Me.Invoke(New AddResultDelegate(AddressOf AddResult), item)
         Else
             SearchResultsList.AddObject(item)
         End If
@@ -322,7 +318,7 @@ Partial Public Class Browser
         If e.ClickCount = 2 Then
             Dim Item As EclipseItem = CType(e.Model, EclipseItem)
             If Item Is Nothing Then Return
-            Dim desiredType As String = CType(e.Column, ColumnHeader).Text
+            Dim desiredType As String = e.Column.Text
             ' Walks up the parent chain to the node type named by the clicked column's header. For
             ' example, double-clicking a trial row in the patient column opens the patient.
             While Item IsNot Nothing AndAlso desiredType <> NodeTypes(Item.NodeType).GetDefaultTypeString

@@ -124,7 +124,6 @@ Public Class SubjectView
     End Sub
 
     Private Sub SubjectView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim progdataFolder As String = Preferences.GetProgramDataFolder()
         MyWkspc = New Workspace.Workspace3D( _
             System.IO.Path.Combine(Preferences.GetProgramDataFolder, "viconlogo.png"), _
             System.IO.Path.Combine(Preferences.GetProgramDataFolder, "WoodenFloor.PNG"), _
