@@ -53,7 +53,7 @@ namespace Workspace
             {
                 // Read before the count check so a missing value hides the marker through the
                 // catch.
-                double AngleValue = DP(xe.Attribute("Value").Value);
+                double AngleValue = ParseDouble(xe.Attribute("Value").Value);
                 // The disc's span is fixed when it is built, so a changed angle builds a new disc.
                 if (AngleValue != m_Degrees)
                 {

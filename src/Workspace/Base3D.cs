@@ -34,7 +34,7 @@ namespace Workspace
         /// Parses with the invariant culture so "12.5" reads the same whatever the machine's
         /// locale; a missing or malformed value throws.
         /// </summary>
-        protected static double DP(string s)
+        protected static double ParseDouble(string s)
         {
             return double.Parse(s, System.Globalization.NumberFormatInfo.InvariantInfo);
         }
@@ -59,7 +59,7 @@ namespace Workspace
             {
                 // The disc angle is passed through a static field, so it must be set just before
                 // the constructor that reads it.
-                FlatDisc3D.s_Degrees = DP(xe.Attribute("Value").Value);
+                FlatDisc3D.s_Degrees = ParseDouble(xe.Attribute("Value").Value);
                 return new AngleAroundAxis(name, ref v3d);
             }
             else if (xe.Name.LocalName == "EulerAngle")
@@ -93,18 +93,18 @@ namespace Workspace
         {
             return new Vector3D()
             {
-                X = DP(xe.Attribute("X").Value),
-                Y = DP(xe.Attribute("Y").Value),
-                Z = DP(xe.Attribute("Z").Value)
+                X = ParseDouble(xe.Attribute("X").Value),
+                Y = ParseDouble(xe.Attribute("Y").Value),
+                Z = ParseDouble(xe.Attribute("Z").Value)
             };
         }
         protected Point3D GetPointFromXML(XElement xe)
         {
             return new Point3D()
             {
-                X = DP(xe.Attribute("X").Value),
-                Y = DP(xe.Attribute("Y").Value),
-                Z = DP(xe.Attribute("Z").Value)
+                X = ParseDouble(xe.Attribute("X").Value),
+                Y = ParseDouble(xe.Attribute("Y").Value),
+                Z = ParseDouble(xe.Attribute("Z").Value)
             };
         }
     }

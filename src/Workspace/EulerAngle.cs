@@ -28,11 +28,11 @@ namespace Workspace
         {
             // Each disc reads the static angle when built, so every value must be set right before
             // its own constructor.
-            FlatDisc3D.s_Degrees = DP(xe.Attribute("X").Value);
+            FlatDisc3D.s_Degrees = ParseDouble(xe.Attribute("X").Value);
             m_Angle1 = new TransparentDisc(name, "255 0 0", ref v3d);
-            FlatDisc3D.s_Degrees = DP(xe.Attribute("Y").Value);
+            FlatDisc3D.s_Degrees = ParseDouble(xe.Attribute("Y").Value);
             m_Angle2 = new TransparentDisc(name, "0 255 0", ref v3d);
-            FlatDisc3D.s_Degrees = DP(xe.Attribute("Z").Value);
+            FlatDisc3D.s_Degrees = ParseDouble(xe.Attribute("Z").Value);
             m_Angle3 = new TransparentDisc(name, "0 0 255", ref v3d);
             m_Axis1 = new Vector(name, "255 0 0", ref v3d);
             m_Axis2 = new Vector(name, "0 255 0", ref v3d);
@@ -94,9 +94,9 @@ namespace Workspace
         {
             try
             {
-                double YawValue = DP(xe.Attribute("X").Value);
-                double PitchValue = DP(xe.Attribute("Y").Value);
-                double RollValue = DP(xe.Attribute("Z").Value);
+                double YawValue = ParseDouble(xe.Attribute("X").Value);
+                double PitchValue = ParseDouble(xe.Attribute("Y").Value);
+                double RollValue = ParseDouble(xe.Attribute("Z").Value);
                 string order = xe.Attribute("Order").Value;
                 // Row indices into the first segment's 3x3 rotation; the defaults apply to "XYZ"
                 // and to any unrecognised order.
@@ -136,17 +136,17 @@ namespace Workspace
                 // the second is only checked for nine values.
                 if (xSegments.Count() == 2)
                 {
-                    Point3D pos = new Point3D(DP(xSegments.ElementAt(0).Element("Point").Attribute("X").Value), 
-                        DP(xSegments.ElementAt(0).Element("Point").Attribute("Y").Value), DP(xSegments.ElementAt(0).Element("Point").Attribute("Z").Value));
+                    Point3D pos = new Point3D(ParseDouble(xSegments.ElementAt(0).Element("Point").Attribute("X").Value), 
+                        ParseDouble(xSegments.ElementAt(0).Element("Point").Attribute("Y").Value), ParseDouble(xSegments.ElementAt(0).Element("Point").Attribute("Z").Value));
                     string[] v1 = xSegments.ElementAt(0).Element("Rotation").Attribute("Value").Value.Split(' ');
                     string[] v2 = xSegments.ElementAt(1).Element("Rotation").Attribute("Value").Value.Split(' ');
                     if ((v1.Length == 9)&&(v2.Length == 9))
                     {
                         // Row yaw of the row-major matrix: for yaw = 1 this takes values 3, 4 and
                         // 5.
-                        Vector3D vecYAW = new Vector3D(DP(v1[yaw * 3]), DP(v1[yaw * 3 + 1]), DP(v1[yaw * 3 + 2]));
-                        Vector3D vecROL = new Vector3D(DP(v1[roll * 3]), DP(v1[roll * 3 + 1]), DP(v1[roll * 3 + 2]));
-                        Vector3D vecPCH = new Vector3D(DP(v1[pitch * 3]), DP(v1[pitch * 3 + 1]), DP(v1[pitch * 3 + 2]));
+                        Vector3D vecYAW = new Vector3D(ParseDouble(v1[yaw * 3]), ParseDouble(v1[yaw * 3 + 1]), ParseDouble(v1[yaw * 3 + 2]));
+                        Vector3D vecROL = new Vector3D(ParseDouble(v1[roll * 3]), ParseDouble(v1[roll * 3 + 1]), ParseDouble(v1[roll * 3 + 2]));
+                        Vector3D vecPCH = new Vector3D(ParseDouble(v1[pitch * 3]), ParseDouble(v1[pitch * 3 + 1]), ParseDouble(v1[pitch * 3 + 2]));
                         
                         // Axes are scaled by 200 to be visible; the discs use the same 200 radius.
                         m_Axis1.SetPosition(pos, vecYAW * 200);

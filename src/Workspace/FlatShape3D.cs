@@ -108,8 +108,8 @@ namespace Workspace
       if (point != null && vector != null)
       {
         // Both elements need X, Y and Z attributes, otherwise parsing throws.
-        Vector3D normal = new Vector3D(DP(vector.Attribute("X").Value), DP(vector.Attribute("Y").Value), DP(vector.Attribute("Z").Value));
-        Point3D center = new Point3D(DP(point.Attribute("X").Value), DP(point.Attribute("Y").Value), DP(point.Attribute("Z").Value));
+        Vector3D normal = new Vector3D(ParseDouble(vector.Attribute("X").Value), ParseDouble(vector.Attribute("Y").Value), ParseDouble(vector.Attribute("Z").Value));
+        Point3D center = new Point3D(ParseDouble(point.Attribute("X").Value), ParseDouble(point.Attribute("Y").Value), ParseDouble(point.Attribute("Z").Value));
         // Planes are drawn 2000 by 2000 around the given point.
         SetPosition(2000, 2000, center, normal);
       }

@@ -46,10 +46,10 @@ namespace Workspace
             XElement xVector = xe.Element("Vector");
             if ((xMarker != null) && (xVector != null))
             {
-                Vector3D vec = new Vector3D(DP(xVector.Attribute("X").Value),
-                    DP(xVector.Attribute("Y").Value), DP(xVector.Attribute("Z").Value));
-                Point3D pt = new Point3D(DP(xMarker.Attribute("X").Value),
-                    DP(xMarker.Attribute("Y").Value), DP(xMarker.Attribute("Z").Value));
+                Vector3D vec = new Vector3D(ParseDouble(xVector.Attribute("X").Value),
+                    ParseDouble(xVector.Attribute("Y").Value), ParseDouble(xVector.Attribute("Z").Value));
+                Point3D pt = new Point3D(ParseDouble(xMarker.Attribute("X").Value),
+                    ParseDouble(xMarker.Attribute("Y").Value), ParseDouble(xMarker.Attribute("Z").Value));
                 m_Line.SetPosition(pt, vec); m_Marker.SetPosition(pt.X, pt.Y, pt.Z, false);
             }
             else

@@ -70,7 +70,7 @@ namespace Workspace
     {
       // All three coordinates must be present, otherwise the marker is hidden.
       if (xe.Attribute("X") != null && xe.Attribute("Y") != null && xe.Attribute("Z") != null)
-        SetPosition(DP(xe.Attribute("X").Value), DP(xe.Attribute("Y").Value), DP(xe.Attribute("Z").Value), false);
+        SetPosition(ParseDouble(xe.Attribute("X").Value), ParseDouble(xe.Attribute("Y").Value), ParseDouble(xe.Attribute("Z").Value), false);
       else
         Hide();
     }

@@ -54,17 +54,17 @@ namespace Workspace
                 if ((xRotation != null)&&(xPoint != null)&&(xNumber != null))
                 {
                     // Number gives the length every axis is drawn with.
-                    double AxisLength = DP(xNumber.Attribute("Value").Value);
-                    Point3D Origin = new Point3D(); Origin.X = DP(xPoint.Attribute("X").Value);
-                    Origin.Y = DP(xPoint.Attribute("Y").Value); Origin.Z = DP(xPoint.Attribute("Z").Value);
+                    double AxisLength = ParseDouble(xNumber.Attribute("Value").Value);
+                    Point3D Origin = new Point3D(); Origin.X = ParseDouble(xPoint.Attribute("X").Value);
+                    Origin.Y = ParseDouble(xPoint.Attribute("Y").Value); Origin.Z = ParseDouble(xPoint.Attribute("Z").Value);
                     string[] vals = xRotation.Attribute("Value").Value.Split(' ');
                     // A rotation without nine values is skipped and the previous pose stays on
                     // screen.
                     if (vals.Length == 9)
                     {
-                        Matrix3D matR = new Matrix3D(DP(vals[0]), DP(vals[1]), DP(vals[2]), 0,
-                            DP(vals[3]), DP(vals[4]), DP(vals[5]), 0,
-                            DP(vals[6]), DP(vals[7]), DP(vals[8]), 0,
+                        Matrix3D matR = new Matrix3D(ParseDouble(vals[0]), ParseDouble(vals[1]), ParseDouble(vals[2]), 0,
+                            ParseDouble(vals[3]), ParseDouble(vals[4]), ParseDouble(vals[5]), 0,
+                            ParseDouble(vals[6]), ParseDouble(vals[7]), ParseDouble(vals[8]), 0,
                             0, 0, 0, 1);
                         Vector3D XAxis = new Vector3D(AxisLength, 0, 0);
                         Vector3D YAxis = new Vector3D(0, AxisLength, 0);

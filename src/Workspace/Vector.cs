@@ -42,14 +42,14 @@ namespace Workspace
         {
             try
             {
-                Vector3D vec = new Vector3D(DP(xe.Attribute("X").Value),
-                DP(xe.Attribute("Y").Value), DP(xe.Attribute("Z").Value));
+                Vector3D vec = new Vector3D(ParseDouble(xe.Attribute("X").Value),
+                ParseDouble(xe.Attribute("Y").Value), ParseDouble(xe.Attribute("Z").Value));
                 // Without an anchor point the arrow cannot be placed and is hidden; a parse error
                 // hides it too.
                 if (xe.Element("Point") != null)
                 {
-                    Point3D pt = new Point3D(DP(xe.Element("Point").Attribute("X").Value),
-                        DP(xe.Element("Point").Attribute("Y").Value), DP(xe.Element("Point").Attribute("Z").Value));
+                    Point3D pt = new Point3D(ParseDouble(xe.Element("Point").Attribute("X").Value),
+                        ParseDouble(xe.Element("Point").Attribute("Y").Value), ParseDouble(xe.Element("Point").Attribute("Z").Value));
                     // Head goes at pt + vec: start (1,0,0) with vec (0,2,0) puts it at (1,2,0).
                     m_Line.SetPosition(pt, vec); m_Hat.SetPosition(pt + vec, vec);
                 }
