@@ -81,7 +81,7 @@ Partial Public Class Browser
 
     End Sub
 
-#Region "New Code"
+#Region "List selection, export buttons and image getters"
 
     Private Sub QuickViewTrialList_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles QuickViewTrialList.SelectedIndexChanged
 
