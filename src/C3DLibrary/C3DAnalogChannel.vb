@@ -62,7 +62,7 @@ Public Class C3DAnalogChannel
 
         Dim StartIndex As Integer = MyDataStartIndex
         ' For example, a general scale of 0.5 and a channel scale of 2 give 1.0.
-        Dim GeneralScale As Single = MyFile.GeneralAnalogScale * Me.Scale
+        Dim CombinedScale As Single = MyFile.GeneralAnalogScale * Me.Scale
         Dim OffsetVal As Integer = Me.Offset
         Dim UseFloats As Boolean = MyFile.UsesFloatingPoint
         Dim Format As EC3DAnalogFormats = MyFile.AnalogFormat
@@ -77,9 +77,9 @@ Public Class C3DAnalogChannel
                     If Format = EC3DAnalogFormats.EC3D_SignedAnalog Then
                         ' For example, a raw value of 2100 with offset 2048 and scale 0.01 gives
                         ' 0.52. Float data skips offset and scale.
-                        MyData((i * ARV) + j) = (BitConverter.ToInt16(MyFile.MyC3DData, StartIndex + (j * 2)) - OffsetVal) * GeneralScale
+                        MyData((i * ARV) + j) = (BitConverter.ToInt16(MyFile.MyC3DData, StartIndex + (j * 2)) - OffsetVal) * CombinedScale
                     Else
-                        MyData((i * ARV) + j) = (BitConverter.ToUInt16(MyFile.MyC3DData, StartIndex + (j * 2)) - OffsetVal) * GeneralScale
+                        MyData((i * ARV) + j) = (BitConverter.ToUInt16(MyFile.MyC3DData, StartIndex + (j * 2)) - OffsetVal) * CombinedScale
                     End If
 
                 End If

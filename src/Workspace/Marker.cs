@@ -75,9 +75,9 @@ namespace Workspace
         Hide();
     }
 
-    public void NewFrameAvailable(double x, double y, double z, bool o)
+    public void NewFrameAvailable(double x, double y, double z, bool occluded)
     {
-      SetPosition(x, y, z, o);
+      SetPosition(x, y, z, occluded);
     }
   }
 }

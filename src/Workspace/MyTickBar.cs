@@ -129,7 +129,7 @@ namespace Workspace
             VisualEdgeMode = EdgeMode.Aliased;
 
             // Bands are thirds of the height. Below, Left events go in the top third, Right in the
-            // middle and Lower in the bottom. The lane variable picks the marker shape, not the
+            // middle and Lower in the bottom. symbolIndex picks the marker shape, not the
             // band.
             Rect leftBand = new Rect(0, 0, ActualWidth, ActualHeight / 3);
             Rect rightBand = new Rect(0, ActualHeight / 3, ActualWidth, ActualHeight / 3);
@@ -169,59 +169,59 @@ namespace Workspace
                 t = (int)t;
 
                 double y = -1.0;
-                int lane = -1;
+                int symbolIndex = -1;
 
                 switch (evt.EventType)
                 {
                     case EC3DValnebexEventTypes.ForeContactLeft:
                         y = 0.0;
-                        lane = 0;
+                        symbolIndex = 0;
                         break;
                     case EC3DValnebexEventTypes.ForeOffLeft:
                         y = 0.0;
-                        lane = 1;
+                        symbolIndex = 1;
                         break;
                     case EC3DValnebexEventTypes.GeneralLeft:
                         y = 0.0;
-                        lane = 2;
+                        symbolIndex = 2;
                         break;
                     case EC3DValnebexEventTypes.ForeContactRight:
                         y = ActualHeight / 3;
-                        lane = 0;
+                        symbolIndex = 0;
                         break;
                     case EC3DValnebexEventTypes.ForeOffRight:
                         y = ActualHeight / 3;
-                        lane = 1;
+                        symbolIndex = 1;
                         break;
                     case EC3DValnebexEventTypes.GeneralRight:
                         y = ActualHeight / 3;
-                        lane = 2;
+                        symbolIndex = 2;
                         break;
                     case EC3DValnebexEventTypes.ForeContactLower:
                         y = 2 * ActualHeight / 3;
-                        lane = 0;
+                        symbolIndex = 0;
                         break;
                     case EC3DValnebexEventTypes.ForeOffLower:
                         y = 2 * ActualHeight / 3;
-                        lane = 1;
+                        symbolIndex = 1;
                         break;
                     case EC3DValnebexEventTypes.GeneralLower:
                         y = 2 * ActualHeight / 3;
-                        lane = 2;
+                        symbolIndex = 2;
                         break;
                     case EC3DValnebexEventTypes.Custom:
                         y = 0.0;
-                        lane = 3;
+                        symbolIndex = 3;
                         break;
                 }
 
-                // Event types missing from the switch leave y and lane at -1 and are not drawn.
-                if (y >= 0 && lane >= 0)
+                // Event types missing from the switch leave y and symbolIndex at -1 and are not drawn.
+                if (y >= 0 && symbolIndex >= 0)
                 {
                     PolyLineSegment polyLineSegment = new PolyLineSegment();
                     double[,] symbol = null;
 
-                    switch (lane)
+                    switch (symbolIndex)
                     {
                         case 0:
                             symbol = s_FootContactSymbol;

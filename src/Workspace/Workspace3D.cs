@@ -135,10 +135,10 @@ namespace Workspace
             m_Walls[2].SetPosition(m_DefaultFloorSize, 0, new Point3D(5000, 0, m_Walls[2].m_AspectRatio * m_DefaultFloorSize / 2), new Vector3D(-1, 0, 0));
             m_Walls[3].SetPosition(m_DefaultFloorSize, 0, new Point3D(-5000, 0, m_Walls[3].m_AspectRatio * m_DefaultFloorSize / 2), new Vector3D(1, 0, 0));
 
-            BigBox Obj = new BigBox();
+            BigBox bigBox = new BigBox();
             // Fully transparent, so it does not show but still takes part in hit tests.
-            Obj.Material = new DiffuseMaterial(new SolidColorBrush(Color.FromArgb(0, 0, 0, 0)));
-            MyViewport.Children.Add(Obj);
+            bigBox.Material = new DiffuseMaterial(new SolidColorBrush(Color.FromArgb(0, 0, 0, 0)));
+            MyViewport.Children.Add(bigBox);
 
             m_GraphPage = new GraphPage.GraphPage2D();
             m_FullScreenGraphPage = new GraphPage.GraphPage2D();
