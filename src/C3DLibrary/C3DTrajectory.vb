@@ -131,7 +131,7 @@ Public Class C3DTrajectory
             Return New C3DPoint(MyRXYZ(0)(index) < 0, MyRXYZ(1)(index), MyRXYZ(2)(index), MyRXYZ(3)(index))
         ElseIf component = EC3DTrajectoryComponent.TIME_RELATIVE Then
             ' Time of the frame from the first frame, in seconds
-            Return New C3DSingle(CSng(index / MyFile.VideoRate))
+            Return New C3DSingle(index / MyFile.VideoRate)
         Else
             If MyRXYZ(0)(index) >= 0 Then
                 Return New C3DSingle(MyRXYZ(component)(index))

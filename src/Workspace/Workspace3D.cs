@@ -126,7 +126,7 @@ namespace Workspace
             m_Walls[3] = new TexturedRectangle("Wall4", wallImagePath, ref Root3D);
 
             m_Floor.SetPosition(m_DefaultFloorSize, m_DefaultFloorSize, new Point3D(0, 0, m_FloorZOffset), new Vector3D(0, 0, 1));
-            m_Walkway.SetPosition(m_DefaultWalkwaySize, m_DefaultWalkwaySize, new Point3D(0, 0, 0), new Vector3D(0, 0, 1));
+            m_Walkway.SetPosition(m_DefaultWalkwaySize, m_DefaultWalkwaySize, new Point3D(0, 0, m_WalkwayZOffset), new Vector3D(0, 0, 1));
 
             // Before a trial loads, walls stand at plus or minus 5000, half of m_DefaultFloorSize,
             // around a floor centred on the origin.
@@ -274,7 +274,7 @@ namespace Workspace
                                  new Point3D((m_CamBB[0] + m_CamBB[3]) / 2, (m_CamBB[1] + m_CamBB[4]) / 2, m_FloorZOffset),
                                  new Vector3D(0, 0, 1));
             m_Walkway.SetPosition(m_BB.MaxPoint.X - m_BB.MinPoint.X, m_BB.MaxPoint.Y - m_BB.MinPoint.Y,
-                                  new Point3D((m_BB.MinPoint.X + m_BB.MaxPoint.X) / 2, (m_BB.MinPoint.Y + m_BB.MaxPoint.Y) / 2, 0),
+                                  new Point3D((m_BB.MinPoint.X + m_BB.MaxPoint.X) / 2, (m_BB.MinPoint.Y + m_BB.MaxPoint.Y) / 2, m_WalkwayZOffset),
                                   new Vector3D(0, 0, 1));
 
             // Each wall's height is its width times the texture aspect ratio. Its centre is raised
@@ -310,7 +310,7 @@ namespace Workspace
             MyTickBar.s_VideoFrameRate = file.VideoRate;
             // TimeSpan ticks are 100 ns each, so one playback step equals one video frame.
             // Example: 100 Hz gives 100000 ticks, which is 10 ms.
-            m_Timer.Interval = new TimeSpan((Int64)(10000000f / MyTickBar.s_VideoFrameRate));
+            m_Timer.Interval = new TimeSpan((Int64)(TimeSpan.TicksPerSecond / MyTickBar.s_VideoFrameRate));
             for (int j = 0; j < file.EventCount; j++)
                 MyTickBar.AddEvent(j, ref file);
 
