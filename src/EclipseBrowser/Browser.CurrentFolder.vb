@@ -450,10 +450,10 @@ Partial Public Class Browser
             ' current folder itself. Otherwise the deepest entry from the upward walk stays
             ' active.
             If Not String.IsNullOrEmpty(strActiveENFPath) Then
-                For Each uln As ListViewEntry In AsmCurrentNodes
-                    If uln.GetENFPath() = strActiveENFPath AndAlso
-                            uln.GetPath(-1, False) = AsmCurrentFolder Then
-                        AsmActiveNode = uln
+                For Each entry As ListViewEntry In AsmCurrentNodes
+                    If entry.GetENFPath() = strActiveENFPath AndAlso
+                            entry.GetPath(-1, False) = AsmCurrentFolder Then
+                        AsmActiveNode = entry
                         Exit For
                     End If
                 Next
@@ -594,8 +594,8 @@ Partial Public Class Browser
             UpdateCurrentNodes(strPath, False)
 
             ' Now find the newly created patient folder and set its DOB
-            For Each uln As ListViewEntry In AsmCurrentNodes
-                If uln.Name = strNameString Then
+            For Each patientEntry As ListViewEntry In AsmCurrentNodes
+                If patientEntry.Name = strNameString Then
                     ' we found the newly created patient
                     For Each eRootInfo As XElement In rootNode.Descendants(XName.Get("personaldata", "")).Nodes()
                         Select Case eRootInfo.Name
@@ -607,18 +607,18 @@ Partial Public Class Browser
                                 ' do nothing
 
                             Case Else
-                                uln.SetENFEntry(uln.GetStereoType() & "_INFO",
+                                patientEntry.SetENFEntry(patientEntry.GetStereoType() & "_INFO",
                                                    eRootInfo.Name.ToString(),
                                                    eRootInfo.Value)
 
                         End Select
                     Next
 
-                    uln.SetENFEntry(uln.GetStereoType() & "_INFO",
+                    patientEntry.SetENFEntry(patientEntry.GetStereoType() & "_INFO",
                                        "dateofbirth",
                                        dtBirthDate.ToShortDateString)
 
-                    uln.SaveENF()
+                    patientEntry.SaveENF()
                     Exit For
                 End If
             Next

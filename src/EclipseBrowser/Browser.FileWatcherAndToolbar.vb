@@ -158,14 +158,14 @@ Partial Public Class Browser
     ''' Depth-first search using an exact string match on the entry path. Exit Sub ends only this
     ''' level, so callers higher up keep scanning their remaining siblings.
     ''' </summary>
-    Private Sub UpdateTreeIfNecessary(ByRef filename As String, ByRef nodes As System.Windows.Forms.TreeNodeCollection)
+    Private Sub UpdateTreeIfNecessary(ByRef folder As String, ByRef nodes As System.Windows.Forms.TreeNodeCollection)
         For Each node As Windows.Forms.TreeNode In nodes
             Dim entry As ListViewEntry = TryCast(node.Tag, ListViewEntry)
-            If entry IsNot Nothing AndAlso entry.GetPath(-1, False) = filename Then
+            If entry IsNot Nothing AndAlso entry.GetPath(-1, False) = folder Then
                 UpdateTreeNode(entry, node.Nodes)
                 Exit Sub
             End If
-            UpdateTreeIfNecessary(filename, node.Nodes)
+            UpdateTreeIfNecessary(folder, node.Nodes)
         Next
     End Sub
 

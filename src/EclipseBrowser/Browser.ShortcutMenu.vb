@@ -306,18 +306,18 @@ Partial Public Class Browser
         Try
             Dim subID As String = sender.Tag
             Dim selItem As ListViewEntry = NodeListView.SelectedItems(0).Tag
-            ' Layout assumed: the report's ENF file sits in the session folder, whose parent is
-            ' the subject folder.
-            Dim sessionFolder As String = IO.Path.GetDirectoryName(selItem.GetENFPath)
-            Dim subjectFolder As String = IO.Path.GetDirectoryName(sessionFolder)
-            Dim folder As String = IO.Path.GetFileName(subjectFolder)
+            ' Layout assumed: the report's ENF file sits in the report's own folder, and the folder
+            ' above it is normally the session folder, named by the session date.
+            Dim reportFolder As String = IO.Path.GetDirectoryName(selItem.GetENFPath)
+            Dim parentFolder As String = IO.Path.GetDirectoryName(reportFolder)
+            Dim folder As String = IO.Path.GetFileName(parentFolder)
 
             Dim year As Integer = 0
             Dim month As Integer = 0
             Dim day As Integer = 0
             Try
 
-                ' The subject folder name is read as year-month-day separated by dashes. If any
+                ' The parent folder name is read as year-month-day separated by dashes. If any
                 ' part is missing or not a number, the remaining parts stay 0 and the folder
                 ' creation time is used.
                 Dim idx = folder.IndexOf("-")
@@ -336,7 +336,7 @@ Partial Public Class Browser
             End Try
             Dim sessionDate As DateTime
             If (day = 0 OrElse month = 0 OrElse year = 0) Then
-                sessionDate = IO.Directory.GetCreationTime(subjectFolder)
+                sessionDate = IO.Directory.GetCreationTime(parentFolder)
             Else
                 ' Parts that parse but are out of range, such as month 13, throw here and end in
                 ' "Export failed!".
@@ -344,9 +344,9 @@ Partial Public Class Browser
             End If
 
 
-            ' The data file carries the session folder's own name, e.g. session "Gait" needs
+            ' The data file carries the report folder's own name, e.g. report "Gait" needs
             ' "Gait.dat". It exists only once the report has been saved.
-            Dim dataFile As String = IO.Path.Combine(sessionFolder, IO.Path.GetFileName(sessionFolder) & ".dat")
+            Dim dataFile As String = IO.Path.Combine(reportFolder, IO.Path.GetFileName(reportFolder) & ".dat")
             If Not IO.File.Exists(dataFile) Then
                 MsgBox("Could not find the Polygon data files. Have you saved the report?")
                 Return
@@ -380,11 +380,11 @@ Partial Public Class Browser
                 Next
 
                 For Each fileName As String In avifiles
-                    ' Videos are looked up in the subject folder and copied, overwriting, into the
-                    ' session folder handed to the exporter. Names without a file there are
+                    ' Videos are looked up in the parent folder and copied, overwriting, into the
+                    ' report folder handed to the exporter. Names without a file there are
                     ' skipped.
-                    If IO.File.Exists(IO.Path.Combine(subjectFolder, fileName)) Then
-                        IO.File.Copy(IO.Path.Combine(subjectFolder, fileName), IO.Path.Combine(sessionFolder, fileName), True)
+                    If IO.File.Exists(IO.Path.Combine(parentFolder, fileName)) Then
+                        IO.File.Copy(IO.Path.Combine(parentFolder, fileName), IO.Path.Combine(reportFolder, fileName), True)
                     End If
                 Next
 
@@ -392,12 +392,12 @@ Partial Public Class Browser
 
             'Find other files to copy
             For Each fileName As String In SubjectMeasurementsModule.ExtraFilesToCopy
-                ' Entries may be absolute paths or names relative to the subject folder.
+                ' Entries may be absolute paths or names relative to the parent folder.
                 If Not IO.File.Exists(fileName) Then
-                    fileName = IO.Path.Combine(subjectFolder, fileName)
+                    fileName = IO.Path.Combine(parentFolder, fileName)
                 End If
                 If IO.File.Exists(fileName) Then
-                    IO.File.Copy(fileName, IO.Path.Combine(sessionFolder, IO.Path.GetFileName(fileName)), True)
+                    IO.File.Copy(fileName, IO.Path.Combine(reportFolder, IO.Path.GetFileName(fileName)), True)
                 End If
             Next
 
@@ -406,7 +406,7 @@ Partial Public Class Browser
             ' argument.
             cmd &= """" & subID.Replace("""", "\""") & """"
             cmd &= " -outputfolder="
-            cmd &= """" & sessionFolder & """"
+            cmd &= """" & reportFolder & """"
             cmd &= " -sessiondate="
             ' The short date format follows the current culture.
             cmd &= sessionDate.Date.ToShortDateString()

@@ -34,9 +34,9 @@ Module ListViewEntryModule
             ' Matching is on the lowercased extension including its dot, so ExtensionsList entries
             ' must be lowercase with a leading dot. An unknown extension leaves MyIndex at -1,
             ' making the entry invalid.
-            Dim m As Integer = Array.IndexOf(ExtensionsList, Path.GetExtension(p).ToLower)
-            If m >= 0 Then
-                MyExtension = m
+            Dim extIndex As Integer = Array.IndexOf(ExtensionsList, Path.GetExtension(p).ToLower)
+            If extIndex >= 0 Then
+                MyExtension = extIndex
                 MyIndex = GetSecondExtension(p)
             Else
                 MyIndex = -1
@@ -122,11 +122,11 @@ Module ListViewEntryModule
         Public Overrides Function Equals(ByVal obj As Object) As Boolean
             If TypeOf obj Is String Then
                 Dim p As String = CType(obj, String)
-                Dim m As Integer = Array.IndexOf(ExtensionsList, Path.GetExtension(p).ToLower)
+                Dim extIndex As Integer = Array.IndexOf(ExtensionsList, Path.GetExtension(p).ToLower)
                 ' A string matches on both the extension and the second-extension number, so
                 ' "a.1.c3d" and "a.2.c3d" are separate entries. Another EclipseExtension matches
                 ' only when it is the same instance.
-                Return m = MyExtension AndAlso MyIndex = GetSecondExtension(p)
+                Return extIndex = MyExtension AndAlso MyIndex = GetSecondExtension(p)
             ElseIf TypeOf obj Is EclipseExtension Then
                 Return (obj Is Me)
             Else : Return False

@@ -55,12 +55,12 @@ Public Class PreferencesGlobalOrLocalDlg
         EclipseDBListView.Items.Clear()
 
         For Each d As Preferences.EclipseDatabase In Preferences.RegisteredEclipseDatabases
-            Dim e As ListViewItem = EclipseDBListView.Items.Add(d.Name)
+            Dim item As ListViewItem = EclipseDBListView.Items.Add(d.Name)
             ' The Tag holds the registered object itself, so Unregister and Apply act on that
             ' instance rather than on a match by name.
-            e.Tag = d
-            e.SubItems.Add(d.Folder)
-            e.SubItems.Add(d.Scheme)
+            item.Tag = d
+            item.SubItems.Add(d.Folder)
+            item.SubItems.Add(d.Scheme)
         Next
 
 
@@ -146,9 +146,9 @@ Public Class PreferencesGlobalOrLocalDlg
                 Dim db As New Preferences.EclipseDatabase(f)
                 db.Scheme = CurrentPreferenceCB.SelectedItem.ToString
 
-                For Each dd As Preferences.EclipseDatabase In Preferences.RegisteredEclipseDatabases
+                For Each registered As Preferences.EclipseDatabase In Preferences.RegisteredEclipseDatabases
                     ' Duplicates are detected by ENFPath, not by name.
-                    If dd.ENFPath = db.ENFPath Then
+                    If registered.ENFPath = db.ENFPath Then
                         MessageBox.Show("Already registered!", "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Exit Sub
                     End If

@@ -149,8 +149,8 @@ Friend MustInherit Class SearchSchemeEntry
         ' SubjectName. This happens only when this entry targets the stereotype at index 6, so
         ' the parent walk below can reach that subject.
         If item.NodeType = Globals.ENodeTypes.ETrial AndAlso StereoType = Globals.StereoTypeStrings(Globals.ENodeTypes.ESubject) AndAlso sessionItems IsNot Nothing Then
-            Dim subject As Integer = Array.IndexOf(sessionItems, item.SubjectName)
-            If subject >= 0 AndAlso sessionItems(subject).NodeType = Globals.ENodeTypes.ESubject Then item.AssignNewParent(sessionItems(subject))
+            Dim subjectIndex As Integer = Array.IndexOf(sessionItems, item.SubjectName)
+            If subjectIndex >= 0 AndAlso sessionItems(subjectIndex).NodeType = Globals.ENodeTypes.ESubject Then item.AssignNewParent(sessionItems(subjectIndex))
         End If
         ' For a named stereotype, climbs from the item towards its ancestors until the node
         ' type matches. Reaching an item with no parent means no match, so the entry fails. An

@@ -291,10 +291,10 @@ Public Class TextProgressbar : Inherits ProgressBar
             If ProgressBarRenderer.IsSupported Then ProgressBarRenderer.DrawHorizontalChunks(g, clip) Else g.FillRectangle(SystemBrushes.Highlight, clip)
         End If
 
-        Dim percent As String = Value.ToString() & "/" & Maximum.ToString()
+        Dim progressText As String = Value.ToString() & "/" & Maximum.ToString()
         ' Parent must be set before painting.
         Dim fnt As Font = Me.Parent.Font
-        Dim len As SizeF = g.MeasureString(percent, fnt)
-        g.DrawString(percent, fnt, Brushes.Black, New PointF(rect.Left + rect.Width / 2 - (len.Width / 2), rect.Top + rect.Height / 2 - (len.Height / 2)))
+        Dim textSize As SizeF = g.MeasureString(progressText, fnt)
+        g.DrawString(progressText, fnt, Brushes.Black, New PointF(rect.Left + rect.Width / 2 - (textSize.Width / 2), rect.Top + rect.Height / 2 - (textSize.Height / 2)))
     End Sub
 End Class
