@@ -468,9 +468,9 @@ Partial Public Class Browser
                   Dim index As Integer = Array.IndexOf(Preferences.ForceplateStrikeStrings, CType(subItem.Tag, FPENFEntry).MyString) + 1
                   If index >= Preferences.ForceplateStrikeStrings.Length Then index = 0
                   If My.Computer.Keyboard.CtrlKeyDown Then
-                    index = 2
+                    index = Preferences.LeftStrikeIndex
                   ElseIf My.Computer.Keyboard.AltKeyDown Then
-                    index = 3
+                    index = Preferences.RightStrikeIndex
                   End If
                   CType(subItem.Tag, FPENFEntry).MyString = Preferences.ForceplateStrikeStrings(index)
                   subItem.Text = Preferences.ColumnLayoutArray(i - 1).MyValues(index).MyValue

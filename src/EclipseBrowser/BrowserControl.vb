@@ -208,13 +208,13 @@ Partial Public Class Browser
 
         ' The return value is an image index. Databases use 0, entries use their node type as an
         ' int, and anything else uses 8.
-        If TypeOf row Is Preferences.EclipseDatabase Then Return 0
+        If TypeOf row Is Preferences.EclipseDatabase Then Return CInt(ENodeTypes.EEclipseDatabase)
 
         ' The ENodeTypes values must line up with the image order in NodeSymbols. The same cast is
         ' used for the menu icons below.
         If TypeOf row Is ListViewEntryModule.ListViewEntry Then Return CInt(DirectCast(row, ListViewEntryModule.ListViewEntry).GetNodeType)
 
-        Return 8
+        Return CInt(ENodeTypes.EUnknownNode)
 
     End Function
 
