@@ -490,7 +490,6 @@ Partial Public Class Browser
                 , Preferences.EColumnType.Pathology _
                 , Preferences.EColumnType.Activity
                 '----------- ENF values: summon the appropriate dropdown text editor for the newly-selected value -----------
-                Dim col As Integer = Preferences.ColumnLayoutArray(i - 1).Type
                 If Preferences.ColumnLayoutArray(i - 1).MyValues.Count > 0 Then
                   ' A dropdown list is specified in our preferences (from column definitions)
                   Dim bounds As Rectangle = subItem.Bounds

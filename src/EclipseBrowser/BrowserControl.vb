@@ -25,8 +25,7 @@ Partial Public Class Browser
 
         ' get the groups XElements that have the type set to timeseries
         TimeSeriesGroups = SearchableItemsXML.<Group>. _
-        Where(Function(p As System.Xml.Linq.XElement) p.@TYPE = "TimeSeries"). _
-        Select(Function(p As System.Xml.Linq.XElement) p)
+        Where(Function(p As System.Xml.Linq.XElement) p.@TYPE = "TimeSeries")
 
         ' for each of the groups
         For Each MyGroup As System.Xml.Linq.XElement In TimeSeriesGroups

@@ -144,8 +144,7 @@ Module Preferences
         End Sub
 
         Public Function WriteXML() As XElement
-            Dim xs As New XElement(<NodeType STEREOTYPE=<%= MyStereoType %> TYPESTRINGS=<%= GetAllTypeStrings() %>/>)
-            Return xs
+            Return New XElement(<NodeType STEREOTYPE=<%= MyStereoType %> TYPESTRINGS=<%= GetAllTypeStrings() %>/>)
         End Function
 
         Public Function IsType(ByVal type As String) As Boolean
@@ -316,9 +315,7 @@ Module Preferences
         End Function
 
         Public Function WriteXML() As XElement
-            Dim xs As New XElement(<ColumnValue VALUE=<%= MyValue %> COLOUR=<%= MyColour.ToArgb() %>/>)
-
-            Return xs
+            Return New XElement(<ColumnValue VALUE=<%= MyValue %> COLOUR=<%= MyColour.ToArgb() %>/>)
         End Function
     End Class
 
@@ -492,8 +489,7 @@ Module Preferences
         End Sub
 
         Public Function WriteXML() As XElement
-            Dim xs As New XElement(<Path KEY=<%= Me.Key %> PATH=<%= MyPath %>/>)
-            Return xs
+            Return New XElement(<Path KEY=<%= Me.Key %> PATH=<%= MyPath %>/>)
         End Function
     End Class
 
@@ -618,8 +614,7 @@ Module Preferences
         End Sub
 
         Public Function WriteXML() As XElement
-            Dim xs As New XElement(<EclipseDatabase PATH=<%= MyPath %> LASTOPENED=<%= MyLastOpenedTime.ToString %> SCHEME=<%= MyPreferenceScheme %>/>)
-            Return xs
+            Return New XElement(<EclipseDatabase PATH=<%= MyPath %> LASTOPENED=<%= MyLastOpenedTime.ToString %> SCHEME=<%= MyPreferenceScheme %>/>)
         End Function
 
         Public Overrides Function Equals(ByVal obj As Object) As Boolean
