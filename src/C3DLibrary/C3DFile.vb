@@ -70,7 +70,7 @@ Public Class C3DFile
             outStream.WriteByte(GetEncodedBytesLength(MyName, MyIsLocked))
             outStream.WriteByte(Convert.ToByte(256 - MyID))
             SaveString(outStream, MyName, 0)
-            C3DConstants.SaveUInt16(outStream, GetEncodedBytes(MyDescription).Length + 3)
+            C3DConstants.SaveUInt16(outStream, GetEncodedBytesLength(MyDescription) + 3)
             outStream.WriteByte(GetEncodedBytesLength(MyDescription))
             SaveString(outStream, MyDescription, 0)
             For Each Param As C3D_PARAM In MyC3DParams
@@ -355,7 +355,7 @@ Public Class C3DFile
             Dim maxStringLength As Integer
             Dim ObjectSize As Byte = GetObjectSizeInBytes(maxStringLength)
             If ObjectSize = 255 Then
-                C3DConstants.SaveUInt16(outStream, MyDimensionCount + 1 + ElementCount * maxStringLength + GetEncodedBytes(MyDescription).Length + 5)
+                C3DConstants.SaveUInt16(outStream, MyDimensionCount + 1 + ElementCount * maxStringLength + GetEncodedBytesLength(MyDescription) + 5)
                 outStream.WriteByte(&HFF)
 
                 ' WRITE DIMENSIONS
@@ -387,7 +387,7 @@ Public Class C3DFile
             Else
                 C3DConstants.SaveUInt16(outStream, MyDimensionCount + _
                                                 ElementCount * ObjectSize + _
-                                                GetEncodedBytes(MyDescription).Length + 5)
+                                                GetEncodedBytesLength(MyDescription) + 5)
                 outStream.WriteByte(ObjectSize)
                 outStream.WriteByte(Convert.ToByte(MyDimensionCount))
                 If MyValues.Length = 0 Then
