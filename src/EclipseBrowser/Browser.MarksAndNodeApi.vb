@@ -589,24 +589,12 @@ Partial Public Class Browser
             Next
             Return String.Empty
         Else
-            Dim OldName As String = lastCreated.Name
-            Dim InsertPos As Integer = OldName.Length - 1
-            Dim NumDigits As Integer = 0
-            While InsertPos >= 0 AndAlso Char.IsNumber(OldName(InsertPos))
-                InsertPos -= 1
-                NumDigits += 1
-            End While
-            If InsertPos < OldName.Length - 1 Then
-                'string contains trailing number(s), try to increment number, add padding and append
-                Dim NewNum As String = CLng(OldName.Substring(InsertPos + 1) + 1).ToString
-                While NewNum.Length < NumDigits
-                    NewNum = "0" & NewNum
-                End While
-                Return OldName.Substring(0, InsertPos + 1) + NewNum
-            Else
+            Dim NextName As String = IncrementTrailingNumber(lastCreated.Name)
+            If NextName = lastCreated.Name Then
                 'string has no trailing numbers, append '01'
-                Return OldName & "01"
+                Return lastCreated.Name & "01"
             End If
+            Return NextName
         End If
     End Function
 

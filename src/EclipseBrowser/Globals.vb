@@ -272,6 +272,20 @@ Module Globals
     End Function
 
     ''' <summary>
+    ''' Raises a name's trailing number by one, keeping its count of digits: "Walk09" gives "Walk10"
+    ''' and "99" gives "100". A name without trailing digits comes back unchanged.
+    ''' </summary>
+    Friend Function IncrementTrailingNumber(ByVal name As String) As String
+        Dim idx As Integer = name.Length - 1
+        While idx >= 0 AndAlso Char.IsDigit(name(idx))
+            idx -= 1
+        End While
+        If idx = name.Length - 1 Then Return name
+        Dim number As Decimal = Convert.ToDecimal(name.Substring(idx + 1))
+        Return name.Substring(0, idx + 1) & (number + 1).ToString(New String("0"c, name.Length - idx - 1))
+    End Function
+
+    ''' <summary>
     ''' Method to get patient string given the first name, last name and dob.
     ''' </summary>
     ''' <param name="fn">The patient's first name</param>
