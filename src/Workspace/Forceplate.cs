@@ -16,7 +16,7 @@ namespace Workspace
     public Forceplate(string RGBColor, ref ModelVisual3D v3d, ref double[] Corners) : base(ref v3d, "ForcePlate", RGBColor, 255)
     {
       // The plate image sits with the subject view's images, in Valnebex\Eclipse under the common application data folder.
-      m_Plate.Material = new DiffuseMaterial(new ImageBrush(new System.Windows.Media.Imaging.BitmapImage(new System.Uri(System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "Valnebex", "Eclipse", "FP.jpg"), System.UriKind.Absolute))));
+      m_Plate.Material = new DiffuseMaterial(new ImageBrush(new System.Windows.Media.Imaging.BitmapImage(new System.Uri(System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), Directories.Valnebex, "Eclipse", "FP.jpg"), System.UriKind.Absolute))));
 
         v3d.Children.Add(m_Plate);
 
